@@ -30,4 +30,8 @@ Function GetvwProjectCheckDataAdapter() As IvwProjectCheckDataAdapter
 
 Function GetvwProjectDataAdapter() As IvwProjectDataAdapter
 
+Function GetDeklaritTransaction(ByVal level As IsolationLevel) As Deklarit.Data.IDeklaritTransaction
+
+Function GetDeklaritTransaction() As Deklarit.Data.IDeklaritTransaction
+
 End Interface

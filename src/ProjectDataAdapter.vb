@@ -129,14 +129,14 @@ Public Class ProjectDataAdapter
     ''' Returns 0 rather than a row count. A missing ID raises ProjectNotFoundException instead
     ''' of returning normally.
     ''' </summary>
-    Public Overloads Overridable Function Fill(ByVal dataSet As ProjectDataSet, ByVal projectID As Integer) As Integer
+    Public Overloads Overridable Function Fill(ByVal dataSet As ProjectDataSet, ByVal projectID As Integer) As Integer Implements IProjectDataAdapter.Fill
         If Not FillByProjectID(dataSet, projectID) Then
             Throw New ProjectNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture, m_ResourceManager.GetString("inex"), resourceManagerTables.GetString("Project")))
         End If
         Return 0
     End Function
 
-    Public Overloads Overridable Function Fill(ByVal dataSet As ProjectDataSet) As Integer
+    Public Overloads Overridable Function Fill(ByVal dataSet As ProjectDataSet) As Integer Implements IProjectDataAdapter.Fill
 
         ' Once GetFillParameters has created the parameter, Fill loads only that project. The
         ' parameter's Value must be set to an integer text, because Value.ToString() is parsed
@@ -158,7 +158,7 @@ Public Class ProjectDataAdapter
         Return 0
     End Function
 
-    Public Overloads Overridable Function FillByProjectID(ByVal dataSet As ProjectDataSet, ByVal projectID As Integer) As Boolean
+    Public Overloads Overridable Function FillByProjectID(ByVal dataSet As ProjectDataSet, ByVal projectID As Integer) As Boolean Implements IProjectDataAdapter.FillByProjectID
         InitializeMembers()
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
         ProjectSet = dataSet
@@ -206,7 +206,7 @@ Public Class ProjectDataAdapter
     ''' startRow is the number of rows to skip and maxRows is the page size. A negative maxRows
     ''' loads all rows from the start.
     ''' </summary>
-    Public Overloads Overridable Function FillPage(ByVal dataSet As ProjectDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overloads Overridable Function FillPage(ByVal dataSet As ProjectDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IProjectDataAdapter.FillPage
         InitializeMembers()
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
         ProjectSet = dataSet
@@ -221,7 +221,7 @@ Public Class ProjectDataAdapter
 
 #End Region
 
-    Public Overridable Function GetRecordCount() As Integer
+    Public Overridable Function GetRecordCount() As Integer Implements IProjectDataAdapter.GetRecordCount
         Try
             InitializeMembers()
             Return GetInternalRecordCount()

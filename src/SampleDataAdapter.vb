@@ -251,7 +251,7 @@ Public Class SampleDataAdapter
 	''' <param name="dataRecord"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function Fill(ByVal dataSet As SampleDataSet, ByVal dataRecord As System.Data.IDataRecord) As Integer Implements ISampleDataAdapter.Fill
+	Public Overridable Overloads Function Fill(ByVal dataSet As SampleDataSet, ByVal dataRecord As System.Data.IDataRecord) As Integer
 		' CLng of a DBNull SampleID throws InvalidCastException, so the record must carry a
 		' non-null SampleID.
 		Return Fill(dataSet, CLng(dataRecord("SampleID")))
@@ -323,7 +323,7 @@ Public Class SampleDataAdapter
 	''' <param name="sampleID"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function FillBySampleID(ByVal dataSet As SampleDataSet, ByVal sampleID As Long) As Boolean
+	Public Overridable Overloads Function FillBySampleID(ByVal dataSet As SampleDataSet, ByVal sampleID As Long) As Boolean Implements ISampleDataAdapter.FillBySampleID
 		' The new row below is never added as a blank row. It holds the filter value, and
 		' ScanLoadSample then overwrites it with the first matching record before it is added.
 		Me.InitializeMembers()
@@ -361,7 +361,7 @@ Public Class SampleDataAdapter
 	''' <param name="userID"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function FillByUserID(ByVal dataSet As SampleDataSet, ByVal userID As Integer) As Integer
+	Public Overridable Overloads Function FillByUserID(ByVal dataSet As SampleDataSet, ByVal userID As Integer) As Integer Implements ISampleDataAdapter.FillByUserID
 		' The filter row works as in FillBySampleID: it holds the UserID until the first
 		' result overwrites it.
 		Me.InitializeMembers()
@@ -394,7 +394,7 @@ Public Class SampleDataAdapter
 	''' <param name="maxRows"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function FillPageByUserID(ByVal dataSet As SampleDataSet, ByVal userID As Integer, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Overloads Function FillPageByUserID(ByVal dataSet As SampleDataSet, ByVal userID As Integer, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements ISampleDataAdapter.FillPageByUserID
 		' startRow is zero-based and maxRows is the page size. For example, startRow 20 and
 		' maxRows 10 load the 21st to 30th matching rows by SampleID.
 		Me.InitializeMembers()
@@ -424,7 +424,7 @@ Public Class SampleDataAdapter
 	''' <param name="userID"></param>
 	''' <returns>number of records</returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function GetRecordCountByUserID(ByVal userID As Integer) As Integer
+	Public Overridable Overloads Function GetRecordCountByUserID(ByVal userID As Integer) As Integer Implements ISampleDataAdapter.GetRecordCountByUserID
 		' InitializeMembers must run before the count so that the DataStore and resource
 		' managers exist. Cleanup disposes the DataStore even when the query throws.
 		Try
@@ -472,7 +472,7 @@ Public Class SampleDataAdapter
 	''' <param name="projectID"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function FillByProjectID(ByVal dataSet As SampleDataSet, ByVal projectID As Integer) As Integer
+	Public Overridable Overloads Function FillByProjectID(ByVal dataSet As SampleDataSet, ByVal projectID As Integer) As Integer Implements ISampleDataAdapter.FillByProjectID
 		Me.InitializeMembers()
 		connDefault = dsDefault.GetReadWriteConnection(Me.Transaction)
 		SampleSet = dataSet
@@ -503,7 +503,7 @@ Public Class SampleDataAdapter
 	''' <param name="maxRows"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function FillPageByProjectID(ByVal dataSet As SampleDataSet, ByVal projectID As Integer, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Overloads Function FillPageByProjectID(ByVal dataSet As SampleDataSet, ByVal projectID As Integer, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements ISampleDataAdapter.FillPageByProjectID
 		' Paging works as in FillPageByUserID. For example, startRow 0 and maxRows 25 becomes
 		' SELECT TOP 25.
 		Me.InitializeMembers()
@@ -533,7 +533,7 @@ Public Class SampleDataAdapter
 	''' <param name="projectID"></param>
 	''' <returns>number of records</returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function GetRecordCountByProjectID(ByVal projectID As Integer) As Integer
+	Public Overridable Overloads Function GetRecordCountByProjectID(ByVal projectID As Integer) As Integer Implements ISampleDataAdapter.GetRecordCountByProjectID
 		Try
 			Me.InitializeMembers()
 			Return GetInternalRecordCountByProjectID(projectID)
@@ -575,7 +575,7 @@ Public Class SampleDataAdapter
 	''' <param name="sampleParentID"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function FillBySampleParentID(ByVal dataSet As SampleDataSet, ByVal sampleParentID As Long) As Integer
+	Public Overridable Overloads Function FillBySampleParentID(ByVal dataSet As SampleDataSet, ByVal sampleParentID As Long) As Integer Implements ISampleDataAdapter.FillBySampleParentID
 		Me.InitializeMembers()
 		connDefault = dsDefault.GetReadWriteConnection(Me.Transaction)
 		SampleSet = dataSet
@@ -606,7 +606,7 @@ Public Class SampleDataAdapter
 	''' <param name="maxRows"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function FillPageBySampleParentID(ByVal dataSet As SampleDataSet, ByVal sampleParentID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Overloads Function FillPageBySampleParentID(ByVal dataSet As SampleDataSet, ByVal sampleParentID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements ISampleDataAdapter.FillPageBySampleParentID
 		' Paging works as in FillPageByUserID.
 		Me.InitializeMembers()
 		connDefault = dsDefault.GetReadWriteConnection(Me.Transaction)
@@ -635,7 +635,7 @@ Public Class SampleDataAdapter
 	''' <param name="sampleParentID"></param>
 	''' <returns>number of records</returns>
 	''' <remarks></remarks>
-	Public Overridable Overloads Function GetRecordCountBySampleParentID(ByVal sampleParentID As Long) As Integer
+	Public Overridable Overloads Function GetRecordCountBySampleParentID(ByVal sampleParentID As Long) As Integer Implements ISampleDataAdapter.GetRecordCountBySampleParentID
 		Try
 			Me.InitializeMembers()
 			Return GetInternalRecordCountBySampleParentID(sampleParentID)
@@ -701,7 +701,7 @@ Public Class SampleDataAdapter
 	''' <param name="maxRows"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Overridable Function FillPage(ByVal dataSet As SampleDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As SampleDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements ISampleDataAdapter.FillPage
 		' startRow 0 gives a TOP query. Any other startRow uses ROW_NUMBER paging, which needs
 		' SQL Server 2005 or later, matching the SqlServer2005Handler.
 		Me.InitializeMembers()
@@ -724,7 +724,7 @@ Public Class SampleDataAdapter
 	''' </summary>
 	''' <returns>number of records</returns>
 	''' <remarks></remarks>
-	Public Overridable Function GetRecordCount() As Integer
+	Public Overridable Function GetRecordCount() As Integer Implements ISampleDataAdapter.GetRecordCount
 		Try
 			Me.InitializeMembers()
 			Return GetInternalRecordCount()

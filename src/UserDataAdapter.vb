@@ -79,14 +79,14 @@ Public Class UserDataAdapter
         Return Fill(dataSet, CInt(dataRecord("UserID")))
     End Function
 
-    Public Overridable Overloads Function Fill(ByVal dataSet As UserDataSet, ByVal userID As Int32) As Integer
+    Public Overridable Overloads Function Fill(ByVal dataSet As UserDataSet, ByVal userID As Int32) As Integer Implements IUserDataAdapter.Fill
         If Not FillByUserID(dataSet, userID) Then
             Throw New UserNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("User")))
         End If
         Return 0
     End Function
 
-    Public Overridable Overloads Function Fill(ByVal dataSet As UserDataSet) As Integer
+    Public Overridable Overloads Function Fill(ByVal dataSet As UserDataSet) As Integer Implements IUserDataAdapter.Fill
         If Not fillDataParameters Is Nothing Then
             Fill(dataSet, Integer.Parse(Me.fillDataParameters(0).Value.ToString()))
         Else
@@ -104,7 +104,7 @@ Public Class UserDataAdapter
         Return 0
     End Function
 
-    Public Overridable Overloads Function FillByUserID(ByVal dataSet As UserDataSet, ByVal userID As Int32) As Boolean
+    Public Overridable Overloads Function FillByUserID(ByVal dataSet As UserDataSet, ByVal userID As Int32) As Boolean Implements IUserDataAdapter.FillByUserID
 
         InitializeMembers()
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -138,7 +138,7 @@ Public Class UserDataAdapter
         End If
     End Function
 
-    Public Overridable Function FillPage(ByVal dataSet As UserDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As UserDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IUserDataAdapter.FillPage
 
         InitializeMembers()
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -154,7 +154,7 @@ Public Class UserDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function GetRecordCount() As Integer
+    Public Overridable Function GetRecordCount() As Integer Implements IUserDataAdapter.GetRecordCount
         Try
             InitializeMembers()
             Return GetInternalRecordCount()

@@ -161,7 +161,7 @@ Public Class vwProjectByNameDataAdapter
 
 	#Region "Fill method (with string)"
 
-    Public Overridable Function Fill(ByVal dataSet As vwProjectByNameDataSet, ByVal strProjectName As String) As Integer
+    Public Overridable Function Fill(ByVal dataSet As vwProjectByNameDataSet, ByVal strProjectName As String) As Integer Implements IvwProjectByNameDataAdapter.Fill
         ' Initialize has to run first. It may take the thread's transaction, which the next line
         ' opens the connection against. It also clears AV8strProj, which is set again below.
         Initialize()
@@ -196,7 +196,7 @@ Public Class vwProjectByNameDataAdapter
     ''' <summary>
     ''' startRow is the number of matching rows to skip, and maxRows is the page size.
     ''' </summary>
-    Public Overridable Function FillPage(ByVal dataSet As vwProjectByNameDataSet, ByVal strProjectName As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwProjectByNameDataSet, ByVal strProjectName As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwProjectByNameDataAdapter.FillPage
         Initialize()
 
 		'load select routine commands
@@ -221,7 +221,7 @@ Public Class vwProjectByNameDataAdapter
 	
 	#Region "GetRecordCount method (with string)"
 
-    Public Overridable Function GetRecordCount(ByVal strProjectName As String) As Integer
+    Public Overridable Function GetRecordCount(ByVal strProjectName As String) As Integer Implements IvwProjectByNameDataAdapter.GetRecordCount
         Try
             SetFillParameters(strProjectName)
             Return GetInternalRecordCount(strProjectName)
@@ -290,7 +290,7 @@ Public Class vwProjectByNameDataAdapter
 	#Region "FillPage method (with DataSet)"
 
     ' Fetches the requested page of database rows into the specified DataSet table.
-    Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwProjectByNameDataAdapter.FillPage
         vwProjectByNameSet = dataSet
         If (Not vwProjectByNameSet Is Nothing) Then
             Return FillPage(vwProjectByNameSet, startRow, maxRows)
@@ -310,7 +310,7 @@ Public Class vwProjectByNameDataAdapter
     ''' Uses the name already stored in the fill parameter. Without a prior GetFillParameters or
     ''' Fill call this throws ArgumentException, and the parameter must hold a value.
     ''' </summary>
-    Public Overridable Function Fill(ByVal dataSet As vwProjectByNameDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As vwProjectByNameDataSet) As Integer Implements IvwProjectByNameDataAdapter.Fill
         If (Not fillDataParameters Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString)
         Else
@@ -324,7 +324,7 @@ Public Class vwProjectByNameDataAdapter
 
 	#Region "FillPage method (with custom data set type)"
 
-    Public Overridable Function FillPage(ByVal dataSet As vwProjectByNameDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwProjectByNameDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwProjectByNameDataAdapter.FillPage
         If (Not fillDataParameters Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
         Else
@@ -458,7 +458,7 @@ m_WhereString & "" & _
 
 	#Region "Filter property"
 
-    Public Property Filter() As String
+    Public Property Filter() As String Implements IvwProjectByNameDataAdapter.Filter
         Get
             Return filterCondition
         End Get

@@ -206,7 +206,7 @@ Public Class vwProjectCheckDataAdapter
 	''' <summary>
 	''' The return value is always 0, not the number of rows loaded.
 	''' </summary>
-	Public Overridable Function Fill(ByVal dataSet As vwProjectCheckDataSet, ByVal strProjectNo As String, ByVal blnIsActive As Boolean) As Integer
+	Public Overridable Function Fill(ByVal dataSet As vwProjectCheckDataSet, ByVal strProjectNo As String, ByVal blnIsActive As Boolean) As Integer Implements IvwProjectCheckDataAdapter.Fill
 		Initialize()
 		connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 
@@ -232,7 +232,7 @@ Public Class vwProjectCheckDataAdapter
 	''' Passing startRow 0 and maxRows 10 returns the first ten matching rows in Order. A
 	''' negative maxRows returns all of them.
 	''' </summary>
-	Public Overridable Function FillPage(ByVal dataSet As vwProjectCheckDataSet, ByVal strProjectNo As String, ByVal blnIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As vwProjectCheckDataSet, ByVal strProjectNo As String, ByVal blnIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwProjectCheckDataAdapter.FillPage
 		Initialize()
 		connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 
@@ -253,7 +253,7 @@ Public Class vwProjectCheckDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Function GetRecordCount(ByVal strProjectNo As String, ByVal blnIsActive As Boolean) As Integer
+	Public Overridable Function GetRecordCount(ByVal strProjectNo As String, ByVal blnIsActive As Boolean) As Integer Implements IvwProjectCheckDataAdapter.GetRecordCount
 		Dim _GetRecordCount As Integer
 		Try
 			SetFillParameters(strProjectNo, blnIsActive)
@@ -311,7 +311,7 @@ Public Class vwProjectCheckDataAdapter
 		End If
 	End Function
 
-	Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwProjectCheckDataAdapter.FillPage
 		vwProjectCheckSet = CType(dataSet, vwProjectCheckDataSet)
 
 		If Not vwProjectCheckSet Is Nothing Then
@@ -329,7 +329,7 @@ Public Class vwProjectCheckDataAdapter
 	''' never created. The flag is read back through its string form, so it must parse as True
 	''' or False.
 	''' </summary>
-	Public Overridable Function Fill(ByVal dataSet As vwProjectCheckDataSet) As Integer
+	Public Overridable Function Fill(ByVal dataSet As vwProjectCheckDataSet) As Integer Implements IvwProjectCheckDataAdapter.Fill
 		If Not fillDataParameters Is Nothing Then
 			Fill(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()))
 		Else
@@ -339,7 +339,7 @@ Public Class vwProjectCheckDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Function FillPage(ByVal dataSet As vwProjectCheckDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As vwProjectCheckDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwProjectCheckDataAdapter.FillPage
 		If Not fillDataParameters Is Nothing Then
 			FillPage(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()), startRow, maxRows)
 		Else
@@ -429,7 +429,7 @@ Public Class vwProjectCheckDataAdapter
 		rowProject.AcceptChanges()
 	End Sub
 
-	Public Property Filter() As String
+	Public Property Filter() As String Implements IvwProjectCheckDataAdapter.Filter
 		Get
 			Return filterCondition
 		End Get

@@ -731,7 +731,7 @@ AV13dtEndD = DateTime.MinValue
 		' used, so fills run inside that transaction.
 		If Transaction Is Nothing Then
 			'	use the thread transaction
-			Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(Deklarit.Data.DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
+			Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
 		End If
 
 	End Sub
