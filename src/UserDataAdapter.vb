@@ -66,7 +66,7 @@ Public Class UserDataAdapter
 
     Public Overridable Function [FillSchema](ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
 
-        Dim dtNew As Data.DataTable() = New Data.DataTable(dataSet.Tables.Count) {}
+        Dim dtNew As Data.DataTable() = New Data.DataTable(dataSet.Tables.Count - 1) {}
         dataSet.Tables.CopyTo(dtNew, 0)
         Return dtNew
     End Function
