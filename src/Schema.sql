@@ -31,7 +31,9 @@ CREATE TABLE [Sample] (
     [ProjectID] int NOT NULL,
     [UserID] int NOT NULL,
     [SampleParentID] bigint NULL,
+    -- The adapters read a missing parent as 0 and write it back so; the parent key leaves 0 out.
+    [SampleParentKey] AS (NULLIF([SampleParentID], 0)) PERSISTED,
     CONSTRAINT [FK_Sample_Project] FOREIGN KEY ([ProjectID]) REFERENCES [Project] ([ProjectID]),
     CONSTRAINT [FK_Sample_User] FOREIGN KEY ([UserID]) REFERENCES [User] ([UserID]),
-    CONSTRAINT [FK_Sample_SampleParent] FOREIGN KEY ([SampleParentID]) REFERENCES [Sample] ([SampleID])
+    CONSTRAINT [FK_Sample_SampleParent] FOREIGN KEY ([SampleParentKey]) REFERENCES [Sample] ([SampleID])
 );

@@ -25,6 +25,7 @@ Namespace Deklarit.Data
             sql = Regex.Replace(sql, "SCOPE_IDENTITY\(\)", "last_insert_rowid()", RegexOptions.IgnoreCase)
             sql = LikeConcat.Replace(sql, "$1 || $2 || $3")
             sql = Identity.Replace(sql, "INTEGER NOT NULL PRIMARY KEY AUTOINCREMENT")
+            sql = Regex.Replace(sql, "\)\s+PERSISTED\b", ") STORED", RegexOptions.IgnoreCase)
             Return MoveTopToLimit(sql)
         End Function
 
