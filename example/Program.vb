@@ -6,7 +6,7 @@ Imports SampleTrackingSystemDK
 ''' <summary>
 ''' A host of the back end: it registers the provider name, points the configuration at the
 ''' database file named on its command line, creates the tables when the file is new, adds a
-''' project and lists every project.
+''' project, a user and a sample, lists every project and the new project's samples.
 ''' </summary>
 Module Program
 
@@ -35,10 +35,35 @@ Module Program
         added.Project.AddProjectRow(row)
         projects.Update(added)
 
+        Dim users As New UserDataSet()
+        Dim user As UserDataSet.UserRow = users.User.NewUserRow()
+        user.UserNo = "U" & row.ProjectID
+        user.UserName = "Example user"
+        user.UserIsActive = True
+        users.User.AddUserRow(user)
+        factory.GetUserDataAdapter().Update(users)
+
+        Dim sampleAdapter As ISampleDataAdapter = factory.GetSampleDataAdapter()
+        Dim samples As New SampleDataSet()
+        Dim sample As SampleDataSet.SampleRow = samples.Sample.NewSampleRow()
+        sample("SampleNo") = "S" & row.ProjectID
+        sample("SampleName") = "Example sample"
+        sample("SampleDate") = DateTime.Today
+        sample("IsActive") = True
+        sample.ProjectID = row.ProjectID
+        sample.UserID = user.UserID
+        samples.Sample.AddSampleRow(sample)
+        sampleAdapter.Update(samples)
+
         Dim all As New ProjectDataSet()
         projects.Fill(all)
         For Each project As ProjectDataSet.ProjectRow In all.Project
             Console.WriteLine("{0}  {1}  {2}", project.ProjectID, project("ProjectNo"), project("ProjectName"))
+        Next
+        Dim ofProject As New SampleDataSet()
+        sampleAdapter.FillByProjectID(ofProject, row.ProjectID)
+        For Each listed In ofProject.Sample
+            Console.WriteLine("  sample {0}  {1}  of project {2}", listed.SampleID, listed("SampleNo"), listed.ProjectID)
         Next
         Return 0
     End Function
