@@ -115,8 +115,8 @@ Public Class vwProjectByNameDataAdapter
     End Property
 
     Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-        Dim dataTableArray As System.Data.DataTable() = New System.Data.DataTable(dataSet.Tables.Count) {}
-        dataSet.Tables.CopyTo(dataTableArray, dataSet.Tables.Count)
+        Dim dataTableArray As System.Data.DataTable() = New System.Data.DataTable(dataSet.Tables.Count - 1) {}
+        dataSet.Tables.CopyTo(dataTableArray, 0)
         Return dataTableArray
     End Function
 

@@ -144,9 +144,9 @@ End Function
 
 
     Public Overridable Overloads Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim schemaTables(dataSet.Tables.Count) As DataTable
+        Dim schemaTables(dataSet.Tables.Count - 1) As DataTable
 
-        dataSet.Tables.CopyTo(schemaTables, dataSet.Tables.Count)
+        dataSet.Tables.CopyTo(schemaTables, 0)
 
         FillSchema = schemaTables
     End Function

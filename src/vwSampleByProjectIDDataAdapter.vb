@@ -195,9 +195,9 @@ Public Class vwSampleByProjectIDDataAdapter
     ''' <param name="dataSet">Specifies the DataSet to be filled.</param>
     ''' <param name="schemaType">Specifies the schema to be used.</param>
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim dtTemp As DataTable() = New DataTable(dataSet.Tables.Count) {}
+        Dim dtTemp As DataTable() = New DataTable(dataSet.Tables.Count - 1) {}
 
-        dataSet.Tables.CopyTo(dtTemp, dataSet.Tables.Count)
+        dataSet.Tables.CopyTo(dtTemp, 0)
         Return dtTemp
 
     End Function

@@ -204,8 +204,8 @@ Public Class vwUserCheckDataAdapter
 
    Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements IDataAdapter.FillSchema
 
-      Dim tabs(dataSet.Tables.Count) As DataTable
-      dataSet.Tables.CopyTo(tabs, dataSet.Tables.Count)
+      Dim tabs(dataSet.Tables.Count - 1) As DataTable
+      dataSet.Tables.CopyTo(tabs, 0)
       Return tabs
 
    End Function

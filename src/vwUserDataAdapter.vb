@@ -286,10 +286,10 @@ Public Class vwUserDataAdapter
     ''' <param name="schemaType">Part of the IDataAdapter.</param>
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
 
-        Dim retval(dataSet.Tables.Count) As DataTable
+        Dim retval(dataSet.Tables.Count - 1) As DataTable
 
         ' ### I add the DataTable manually because otherwise I have some problems with DataReader ###
-        dataSet.Tables.CopyTo(retval, dataSet.Tables.Count)
+        dataSet.Tables.CopyTo(retval, 0)
         Return retval
     End Function
     ''' <summary>
