@@ -1,5 +1,3 @@
-Imports Deklarit.Data
-
 ''' <summary>
 ''' The settings every adapter and reader reads. The connection string is the one of the shared
 ''' Deklarit configuration, which a host sets in its configuration or replaces through
