@@ -189,7 +189,7 @@ Public Class ProjectDataAdapter
     ' http://support.microsoft.com/kb/814650
 
     Public Overloads Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IProjectDataAdapter.Fill
-        ProjectSet = CType(dataSet, ProjectDataSet)
+        ProjectSet = TryCast(dataSet, ProjectDataSet)
         If Not ProjectSet Is Nothing Then
             Return Fill(ProjectSet)
         Else
@@ -293,11 +293,11 @@ Public Class ProjectDataAdapter
                     End If
                 Next
 
-                ' This is reached only after every row succeeded. On failure the rows keep
-                ' their pending states, but identity values already written back into inserted
-                ' rows stay.
-                dataSet.AcceptChanges()
+                ' This is reached only after every row succeeded, and the data set is accepted
+                ' only once the commit succeeded. On failure the rows keep their pending states,
+                ' but identity values already written back into inserted rows stay.
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch ex As Exception
                 connDefault.Rollback()
 
@@ -306,6 +306,7 @@ Public Class ProjectDataAdapter
                 Cleanup()
             End Try
         Else
+            Cleanup()
             Throw New ArgumentException(m_ResourceManager.GetString("nulldset"))
         End If
 

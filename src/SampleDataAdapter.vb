@@ -812,11 +812,11 @@ Public Class SampleDataAdapter
 					End If
 				Next
 
+				' The dataset is accepted only after the commit, so a failed commit leaves its
+				' changes pending.
+				connDefault.Commit()
 				' Commit changes in the dataset
 				dataSet.AcceptChanges()
-				' The dataset is accepted before the commit, and only after every row has been
-				' written.
-				connDefault.Commit()
 			Catch e As Exception
 				' Any failure, including an exception from a SampleUpdating or SampleUpdated
 				' handler, undoes every row already written in this call. AcceptChanges has
@@ -827,6 +827,7 @@ Public Class SampleDataAdapter
 				Me.Cleanup()
 			End Try
 		Else
+			Me.Cleanup()
 			Throw New System.ArgumentException(messageResourceManager.GetString("nulldset"))
 		End If
 		Return 0
@@ -1103,12 +1104,15 @@ Public Class SampleDataAdapter
 			' Int64. The new key is written back to the row so the caller sees the stored
 			' SampleID.
 			rowSample.SampleID = Convert.ToInt64(LclSampleReader1.GetDecimal(0))
-			LclSampleReader1.Close()
 		End If
-		' CheckIntegrityErrorsSample always throws. On a foreign-key error the SampleUpdated
-		' event is not raised, and Update rolls the transaction back.
+		LclSampleReader1.Close()
+		' CheckIntegrityErrorsSample always throws. On a foreign-key or duplicate-key error the
+		' SampleUpdated event is not raised, and Update rolls the transaction back.
 		If sblCmdSample.ForeignKeyError Then
 			CheckIntegrityErrorsSample()
+		End If
+		If sblCmdSample.DupKey Then
+			Throw New ConstraintException()
 		End If
 		' SampleUpdated is raised inside the open transaction, before the commit.
 		OnSampleUpdated(New SampleEventArgs(rowSample, StatementType.Insert))

@@ -19,6 +19,9 @@ Public Class ProjectDataAdapterTests
             Dim asDataSet As New ProjectDataSet()
             adapter.Fill(CType(asDataSet, DataSet))
             Assert.Equal(5, asDataSet.Project.Count)
+            Dim plain As New DataSet()
+            adapter.Fill(plain)
+            Assert.Equal(5, plain.Tables("Project").Rows.Count)
 
             Dim page As New ProjectDataSet()
             adapter.FillPage(page, 1, 2)
