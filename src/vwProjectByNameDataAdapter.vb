@@ -152,8 +152,8 @@ Public Class vwProjectByNameDataAdapter
     Private Sub SetFillParameters(ByVal strProjectName As String)
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = strProjectName
         End If
+        fillDataParameters(0).Value = strProjectName
     End Sub
 
 
@@ -272,9 +272,9 @@ Public Class vwProjectByNameDataAdapter
 
     Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer _
     Implements System.Data.IDataAdapter.Fill, IvwProjectByNameDataAdapter.Fill
-        ' dataSet must be a vwProjectByNameDataSet. The implicit conversion throws
-        ' InvalidCastException for any other DataSet type.
-        vwProjectByNameSet = dataSet
+        ' A vwProjectByNameDataSet is filled in place; any other DataSet gets the rows through
+        ' Merge from a new typed set.
+        vwProjectByNameSet = TryCast(dataSet, vwProjectByNameDataSet)
         If (Not vwProjectByNameSet Is Nothing) Then
             Return Fill(vwProjectByNameSet)
         Else
@@ -291,7 +291,7 @@ Public Class vwProjectByNameDataAdapter
 
     ' Fetches the requested page of database rows into the specified DataSet table.
     Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwProjectByNameDataAdapter.FillPage
-        vwProjectByNameSet = dataSet
+        vwProjectByNameSet = TryCast(dataSet, vwProjectByNameDataSet)
         If (Not vwProjectByNameSet Is Nothing) Then
             Return FillPage(vwProjectByNameSet, startRow, maxRows)
         Else

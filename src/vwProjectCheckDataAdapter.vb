@@ -197,10 +197,10 @@ Public Class vwProjectCheckDataAdapter
 	Private Sub SetFillParameters(ByVal strProjectNo As String, ByVal blnIsActive As Boolean)
 		If (fillDataParameters Is Nothing) Then
 			GetFillParameters()
-
-			fillDataParameters(0).Value = strProjectNo
-			fillDataParameters(1).Value = blnIsActive
 		End If
+
+		fillDataParameters(0).Value = strProjectNo
+		fillDataParameters(1).Value = blnIsActive
 	End Sub
 
 	''' <summary>
@@ -299,7 +299,7 @@ Public Class vwProjectCheckDataAdapter
 	End Function
 
 	Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements IDataAdapter.Fill, IvwProjectCheckDataAdapter.Fill
-		vwProjectCheckSet = CType(dataSet, vwProjectCheckDataSet)
+		vwProjectCheckSet = TryCast(dataSet, vwProjectCheckDataSet)
 
 		If Not vwProjectCheckSet Is Nothing Then
 			Return Fill(vwProjectCheckSet)
@@ -312,7 +312,7 @@ Public Class vwProjectCheckDataAdapter
 	End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwProjectCheckDataAdapter.FillPage
-		vwProjectCheckSet = CType(dataSet, vwProjectCheckDataSet)
+		vwProjectCheckSet = TryCast(dataSet, vwProjectCheckDataSet)
 
 		If Not vwProjectCheckSet Is Nothing Then
 			Return FillPage(vwProjectCheckSet, startRow, maxRows)

@@ -178,10 +178,10 @@ End Function
     Private Sub SetFillParameters(ByVal strProjectNo As String, ByVal strProjectName As String, ByVal blnIsActive As Boolean)
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = strProjectNo
-            fillDataParameters(1).Value = strProjectName
-            fillDataParameters(2).Value = blnIsActive
         End If
+        fillDataParameters(0).Value = strProjectNo
+        fillDataParameters(1).Value = strProjectName
+        fillDataParameters(2).Value = blnIsActive
     End Sub
 #End Region
 
@@ -274,7 +274,7 @@ End Function
 End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IvwProjectDataAdapter.Fill
-        Me.vwProjectSet = DirectCast(dataSet, vwProjectDataSet)
+        Me.vwProjectSet = TryCast(dataSet, vwProjectDataSet)
         If (Not (vwProjectSet) Is Nothing) Then
             Return Fill(vwProjectSet)
         Else
@@ -286,7 +286,7 @@ End Function
     End Function
 
     Public Overridable Overloads Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwProjectDataAdapter.FillPage
-        Me.vwProjectSet = DirectCast(dataSet, vwProjectDataSet)
+        Me.vwProjectSet = TryCast(dataSet, vwProjectDataSet)
         If (Not (vwProjectSet) Is Nothing) Then
             Return FillPage(vwProjectSet, startRow, maxRows)
         Else

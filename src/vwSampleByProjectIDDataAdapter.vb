@@ -233,8 +233,8 @@ Public Class vwSampleByProjectIDDataAdapter
     Private Sub SetFillParameters(ByVal intProjectID As System.Int32)
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            Me.fillDataParameters(0).Value = intProjectID
         End If
+        Me.fillDataParameters(0).Value = intProjectID
     End Sub
 
 #End Region '/* IDataAdapter */
@@ -350,9 +350,9 @@ Public Class vwSampleByProjectIDDataAdapter
     ''' <returns>Always returns 0.</returns>
     Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements IvwSampleByProjectIDDataAdapter.Fill, IDataAdapter.Fill
 
-        ' DirectCast throws InvalidCastException for any DataSet that is not a
-        ' vwSampleByProjectIDDataSet.
-        vwSampleByProjectIDSet = DirectCast(dataSet, vwSampleByProjectIDDataSet)
+        ' Any DataSet that is not a vwSampleByProjectIDDataSet gets the rows through Merge from a
+        ' new typed set.
+        vwSampleByProjectIDSet = TryCast(dataSet, vwSampleByProjectIDDataSet)
 
         If Not vwSampleByProjectIDSet Is Nothing Then
             Return Fill(vwSampleByProjectIDSet)
@@ -372,7 +372,7 @@ Public Class vwSampleByProjectIDDataAdapter
     ''' <returns>Always returns 0.</returns>
     Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSampleByProjectIDDataAdapter.FillPage
 
-        vwSampleByProjectIDSet = DirectCast(dataSet, vwSampleByProjectIDDataSet)
+        vwSampleByProjectIDSet = TryCast(dataSet, vwSampleByProjectIDDataSet)
 
         If Not vwSampleByProjectIDSet Is Nothing Then
             Return FillPage(vwSampleByProjectIDSet, startRow, maxRows)

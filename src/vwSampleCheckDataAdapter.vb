@@ -153,8 +153,8 @@ Public Class vwSampleCheckDataAdapter
     Private Sub SetFillParameters(ByVal strSampleNo As String)
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = strSampleNo
         End If
+        fillDataParameters(0).Value = strSampleNo
     End Sub
 
     '/ Fill Dataset with DataSet Component
@@ -236,7 +236,7 @@ Public Class vwSampleCheckDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IvwSampleCheckDataAdapter.Fill
-        vwSampleCheckSet = CType(dataSet, vwSampleCheckDataSet)
+        vwSampleCheckSet = TryCast(dataSet, vwSampleCheckDataSet)
         If (Not vwSampleCheckSet Is Nothing) Then
             Return Fill(vwSampleCheckSet)
         End If
@@ -247,7 +247,7 @@ Public Class vwSampleCheckDataAdapter
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSampleCheckDataAdapter.FillPage
-        vwSampleCheckSet = CType(dataSet, vwSampleCheckDataSet)
+        vwSampleCheckSet = TryCast(dataSet, vwSampleCheckDataSet)
         If (Not vwSampleCheckSet Is Nothing) Then
             Return FillPage(vwSampleCheckSet, startRow, maxRows)
         End If

@@ -279,14 +279,14 @@ Public Class vwSampleDataAdapter
 								ByVal dtEndDate As DateTime)
 		If fillDataParameters Is Nothing Then
 			GetFillParameters()
-			fillDataParameters(0).Value = strSampleNo
-			fillDataParameters(1).Value = strSampleName
-			fillDataParameters(2).Value = strProjectName
-			fillDataParameters(3).Value = strSampleLocation
-			fillDataParameters(4).Value = dtStartDate
-			fillDataParameters(5).Value = dtEndDate
-			
 		End If
+		fillDataParameters(0).Value = strSampleNo
+		fillDataParameters(1).Value = strSampleName
+		fillDataParameters(2).Value = strProjectName
+		fillDataParameters(3).Value = strSampleLocation
+		fillDataParameters(4).Value = dtStartDate
+		fillDataParameters(5).Value = dtEndDate
+			
 
 	End Sub
 #End Region
@@ -452,7 +452,7 @@ End Function
 	Public Overridable Overloads Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements _
 	System.Data.IDataAdapter.Fill, IvwSampleDataAdapter.Fill
 
-		vwSampleSet = CType(dataSet, vwSampleDataSet)
+		vwSampleSet = TryCast(dataSet, vwSampleDataSet)
 
 		If (Not vwSampleSet Is Nothing) Then
 			Return Fill(vwSampleSet)
@@ -467,7 +467,7 @@ End Function
 	Public Overridable Overloads Function FillPage(ByVal dataSet As System.Data.DataSet, _
 	ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSampleDataAdapter.FillPage
 
-		vwSampleSet = CType(dataSet, vwSampleDataSet)
+		vwSampleSet = TryCast(dataSet, vwSampleDataSet)
 
 		If (Not vwSampleSet Is Nothing) Then
 			Return FillPage(vwSampleSet, startRow, maxRows)

@@ -325,14 +325,14 @@ Public Class vwUserDataAdapter
     End Function
 
     Private Sub SetFillParameters(ByVal strUserName As String, ByVal strUserNo As String, ByVal blnUserIsActive As Boolean)
-        ' Values are written only when this call creates the array. If the array already exists,
-        ' it keeps the values it holds.
+        ' The array is created on the first call; every call writes the values, so a later
+        ' Fill(dataSet) repeats the latest search.
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = strUserName
-            fillDataParameters(1).Value = strUserNo
-            fillDataParameters(2).Value = blnUserIsActive
         End If
+        fillDataParameters(0).Value = strUserName
+        fillDataParameters(1).Value = strUserNo
+        fillDataParameters(2).Value = blnUserIsActive
     End Sub
     ''' <summary>
     '''  This method performs a read of the <b>User</b> table and

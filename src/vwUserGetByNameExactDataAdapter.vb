@@ -256,8 +256,8 @@ Public Class vwUserGetByNameExactDataAdapter
 	Private Sub SetFillParameters(ByVal strUserName As String)
 		If fillDataParameters Is Nothing Then
 			GetFillParameters()
-			fillDataParameters(0).Value = strUserName
 		End If
+		fillDataParameters(0).Value = strUserName
 	End Sub
 
 #End Region

@@ -41,6 +41,10 @@ Public Class SearchAdapterTests
             Assert.Equal($"{p3},{p2},{p1}", got(Sub(ds) a.Fill(ds)))
             Assert.Equal($"{p2}", got(Sub(ds) a.FillPage(ds, 1, 1)))
             Assert.Equal($"{p3},{p2},{p1}", got(Sub(ds) a.Fill(CType(ds, DataSet))))
+            Assert.Equal($"{p3},{p2},{p1}", Rows(Of DataSet)(Sub(ds) a.Fill(ds), "ProjectID"))
+            Assert.Equal($"{p2}", Rows(Of DataSet)(Sub(ds) a.FillPage(ds, 1, 1), "ProjectID"))
+            Assert.Equal(1, a.GetRecordCount("Beta"))
+            Assert.Equal("5", got(Sub(ds) a.Fill(ds)))
             a.Filter = $"TM1.[ProjectID] <> {p2}"
             Assert.Equal($"{p3},{p1}", got(Sub(ds) a.Fill(ds, "Alpha")))
         End Using
@@ -62,7 +66,10 @@ Public Class SearchAdapterTests
             Assert.Equal("C,B,A", got(Sub(ds) a.Fill(ds)))
             Assert.Equal("B", got(Sub(ds) a.FillPage(ds, 1, 1)))
             Assert.Equal("C,B,A", got(Sub(ds) a.Fill(CType(ds, DataSet))))
+            Assert.Equal("C,B,A", Rows(Of DataSet)(Sub(ds) a.Fill(ds), "ProjectName"))
+            Assert.Equal("B", Rows(Of DataSet)(Sub(ds) a.FillPage(ds, 1, 1), "ProjectName"))
             Assert.Equal("D", got(Sub(ds) a.Fill(ds, "P1", False)))
+            Assert.Equal("D", got(Sub(ds) a.Fill(ds)))
             a.Filter = "TM1.[ProjectName] <> 'B'"
             Assert.Equal("C,A", got(Sub(ds) a.Fill(ds, "P1", True)))
         End Using
@@ -84,7 +91,10 @@ Public Class SearchAdapterTests
             Assert.Equal("X-12,X-11,X-10", got(Sub(ds) a.Fill(ds)))
             Assert.Equal("X-11", got(Sub(ds) a.FillPage(ds, 1, 1)))
             Assert.Equal("X-12,X-11,X-10", got(Sub(ds) a.Fill(CType(ds, DataSet))))
+            Assert.Equal("X-12,X-11,X-10", Rows(Of DataSet)(Sub(ds) a.Fill(ds), "ProjectNo"))
+            Assert.Equal("X-11", Rows(Of DataSet)(Sub(ds) a.FillPage(ds, 1, 1), "ProjectNo"))
             Assert.Equal("X-13", got(Sub(ds) a.Fill(ds, "X-1", "reen", False)))
+            Assert.Equal("X-13", got(Sub(ds) a.Fill(ds)))
             a.Filter = "TM1.[ProjectNo] <> 'X-11'"
             Assert.Equal("X-12,X-10", got(Sub(ds) a.Fill(ds, "X-1", "reen", True)))
         End Using
@@ -107,6 +117,10 @@ Public Class SearchAdapterTests
             Assert.Equal("S3,S2,S1", got(Sub(ds) a.Fill(ds)))
             Assert.Equal("S2", got(Sub(ds) a.FillPage(ds, 1, 1)))
             Assert.Equal("S3,S2,S1", got(Sub(ds) a.Fill(CType(ds, DataSet))))
+            Assert.Equal("S3,S2,S1", Rows(Of DataSet)(Sub(ds) a.Fill(ds), "SampleNo"))
+            Assert.Equal("S2", Rows(Of DataSet)(Sub(ds) a.FillPage(ds, 1, 1), "SampleNo"))
+            Assert.Equal(1, a.GetRecordCount(p2))
+            Assert.Equal("S4", got(Sub(ds) a.Fill(ds)))
             a.Filter = "TM1.[SampleNo] <> 'S2'"
             Assert.Equal("S3,S1", got(Sub(ds) a.Fill(ds, p1)))
         End Using
@@ -130,6 +144,10 @@ Public Class SearchAdapterTests
             Assert.Equal("L3,L2,L1", got(Sub(ds) a.Fill(ds)))
             Assert.Equal("L2", got(Sub(ds) a.FillPage(ds, 1, 1)))
             Assert.Equal("L3,L2,L1", got(Sub(ds) a.Fill(CType(ds, DataSet))))
+            Assert.Equal("L3,L2,L1", Rows(Of DataSet)(Sub(ds) a.Fill(ds), "SampleLocation"))
+            Assert.Equal("L2", Rows(Of DataSet)(Sub(ds) a.FillPage(ds, 1, 1), "SampleLocation"))
+            Assert.Equal(1, a.GetRecordCount("S-2"))
+            Assert.Equal("L4", got(Sub(ds) a.Fill(ds)))
             a.Filter = "T2.[ProjectName] = 'Alpha'"
             Assert.Equal("L3,L1", got(Sub(ds) a.Fill(ds, "S-1")))
         End Using
@@ -159,6 +177,10 @@ Public Class SearchAdapterTests
             Assert.Equal("A-3,A-2,A-1", got(Sub(ds) a.Fill(ds)))
             Assert.Equal("A-2", got(Sub(ds) a.FillPage(ds, 1, 1)))
             Assert.Equal("A-3,A-2,A-1", got(Sub(ds) a.Fill(CType(ds, DataSet))))
+            Assert.Equal("A-3,A-2,A-1", Rows(Of DataSet)(Sub(ds) a.Fill(ds), "SampleNo"))
+            Assert.Equal("A-2", Rows(Of DataSet)(Sub(ds) a.FillPage(ds, 1, 1), "SampleNo"))
+            Assert.Equal(1, a.GetRecordCount("B-", "ample", "lph", "helf", d0, d1))
+            Assert.Equal("B-1", got(Sub(ds) a.Fill(ds)))
             a.Filter = "TM1.[SampleLocation] <> 'Shelf 2'"
             Assert.Equal("A-3,A-1", got(Sub(ds) a.Fill(ds, "A-", "ample", "lph", "helf", d0, d1)))
         End Using
@@ -203,6 +225,7 @@ Public Class SearchAdapterTests
             Assert.Equal("N-11", got(Sub(ds) a.FillPage(ds, 1, 1)))
             Assert.Equal("N-12,N-11,N-10", got(Sub(ds) a.Fill(CType(ds, DataSet))))
             Assert.Equal("N-13", got(Sub(ds) a.Fill(ds, "nn", "N-1", False)))
+            Assert.Equal("N-13", got(Sub(ds) a.Fill(ds)))
             a.Filter = "TM1.[UserNo] <> 'N-11'"
             Assert.Equal("N-12,N-10", got(Sub(ds) a.Fill(ds, "nn", "N-1", True)))
         End Using
@@ -224,6 +247,8 @@ Public Class SearchAdapterTests
             Assert.Equal($"{u3},{u2},{u1}", got(Sub(ds) a.Fill(ds)))
             Assert.Equal($"{u2}", got(Sub(ds) a.FillPage(ds, 1, 1)))
             Assert.Equal($"{u3},{u2},{u1}", got(Sub(ds) a.Fill(CType(ds, DataSet))))
+            Assert.Equal(1, a.GetRecordCount("Bob"))
+            Assert.Equal("5", got(Sub(ds) a.Fill(ds)))
             a.Filter = $"TM1.[UserID] <> {u2}"
             Assert.Equal($"{u3},{u1}", got(Sub(ds) a.Fill(ds, "Ann")))
         End Using
