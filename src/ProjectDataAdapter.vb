@@ -897,9 +897,9 @@ Public Class ProjectDataAdapter
 
         'if the transaction is not set, the transaction was not began.
         '(for the last commit/rollback the transaction property will not be set)
-        If Me.Transaction Is Nothing Then
-            ' The thread slot is read only when no transaction was set explicitly, so an
-            ' assigned Transaction always takes precedence.
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
+            ' The thread slot is read only when no transaction is set or the one set has
+            ' ended, so an assigned Transaction takes precedence while it lasts.
             Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

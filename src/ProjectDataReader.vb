@@ -109,7 +109,7 @@ Public Class ProjectDataReader
 		scmdbuf = ""
 		' An explicitly set Transaction wins; otherwise the transaction stored in the thread's
 		' named data slot is joined.
-		If Transaction Is Nothing Then Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 	End Sub
 
 End Class

@@ -1683,7 +1683,7 @@ Public Class SampleDataAdapter
 		m_WhereString = ""
 
 		' Use this for the entire transaction
-		If (Me.Transaction Is Nothing) Then
+		If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
 			' With no explicit transaction, the adapter joins the transaction stored in the
 			' thread's named data slot, so work started on the same thread shares it.
 			Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

@@ -42,8 +42,8 @@ Public Class SampleDataReader
     End Sub
 
     ''' <summary>
-    ''' Once set, either here or from the thread slot, this value is kept for all later calls. The
-    ''' slot is read again only while this is Nothing.
+    ''' Once set, either here or from the thread slot, this value is kept for later calls until
+    ''' its transaction ends. The slot is read again only while this is Nothing or ended.
     ''' </summary>
     Public Property Transaction() As IDbTransaction
         Get
@@ -193,7 +193,7 @@ Public Class SampleDataReader
         scmdbuf = ""
         ' Thread.GetData is per thread. On a thread that never stored a transaction this returns
         ' Nothing, and commands run without one.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub

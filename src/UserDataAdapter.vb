@@ -577,7 +577,7 @@ Public Class UserDataAdapter
         'variable status
         IsModified = 0
         m_WhereString = ""
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -101,9 +101,9 @@ Public Class UserDataReader
         m_Disposed = False
         m_Closed = False
         scmdbuf = ""
-        If Transaction Is Nothing Then
-            ' An explicitly set Transaction is kept; only when none is set is the one stored in
-            ' this thread's named slot joined.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
+            ' An explicitly set Transaction is kept while it lasts; only when none is set is the
+            ' one stored in this thread's named slot joined.
             Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub

@@ -223,6 +223,7 @@ Public Class vwProjectByNameDataAdapter
 
     Public Overridable Function GetRecordCount(ByVal strProjectName As String) As Integer Implements IvwProjectByNameDataAdapter.GetRecordCount
         Try
+            Initialize()
             SetFillParameters(strProjectName)
             Return GetInternalRecordCount(strProjectName)
         Finally
@@ -588,9 +589,9 @@ m_WhereString & "" & _
         m_ProjectName = ""
 
 
-        ' An explicitly set Transaction takes precedence. Otherwise the thread's transaction slot
-        ' is read, and whatever it returns is kept for later calls on this instance.
-        If Transaction Is Nothing Then
+        ' An explicitly set Transaction takes precedence. Otherwise, and once the kept one has
+        ' ended, the thread's transaction slot is read again.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(System.Threading.Thread.GetData( _
                                    System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If

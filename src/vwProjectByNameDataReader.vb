@@ -181,9 +181,9 @@ Public Class vwProjectByNameDataReader
         scmdbuf = ""
         m_WhereString = ""
 
-        ' An explicitly set Transaction takes precedence. Otherwise the thread's transaction slot
-        ' is read and the result is kept for later Opens.
-        If Transaction Is Nothing Then
+        ' An explicitly set Transaction takes precedence. Otherwise, and once the kept one has
+        ' ended, the thread's transaction slot is read again.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(System.Threading.Thread.GetData( _
                                    System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If

@@ -256,6 +256,7 @@ Public Class vwProjectCheckDataAdapter
 	Public Overridable Function GetRecordCount(ByVal strProjectNo As String, ByVal blnIsActive As Boolean) As Integer Implements IvwProjectCheckDataAdapter.GetRecordCount
 		Dim _GetRecordCount As Integer
 		Try
+			Initialize()
 			SetFillParameters(strProjectNo, blnIsActive)
 			_GetRecordCount = GetInternalRecordCount(strProjectNo, blnIsActive)
 		Finally
@@ -479,9 +480,9 @@ Public Class vwProjectCheckDataAdapter
 		m__ProjectIsActiveIsNull = False
 		m_ProjectIsActive = False
 
-		' When no transaction was assigned, takes the one stored in the current thread's named
-		' slot. If that slot is empty, Transaction stays Nothing.
-		If Transaction Is Nothing Then
+		' When no transaction was assigned, or it has ended, takes the one stored in the current
+		' thread's named slot. If that slot is empty, Transaction stays Nothing.
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 	End Sub

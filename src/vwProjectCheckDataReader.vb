@@ -196,9 +196,9 @@ Public Class vwProjectCheckDataReader
 
 		scmdbuf = ""
 		m_WhereString = ""
-		' When no transaction was assigned, takes the one stored in the current thread's named
-		' slot. If that slot is empty, Transaction stays Nothing.
-		If Transaction Is Nothing Then
+		' When no transaction was assigned, or it has ended, takes the one stored in the current
+		' thread's named slot. If that slot is empty, Transaction stays Nothing.
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 	End Sub

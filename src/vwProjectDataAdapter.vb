@@ -232,6 +232,7 @@ End Function
     Public Overridable Overloads Function GetRecordCount(ByVal strProjectNo As String, ByVal strProjectName As String, ByVal blnIsActive As Boolean) As Integer Implements IvwProjectDataAdapter.GetRecordCount
         Dim retRecordCount As Integer
   Try
+    Initialize()
     SetFillParameters(strProjectNo, strProjectName, blnIsActive)
     retRecordCount = GetInternalRecordCount(strProjectNo, strProjectName, blnIsActive)
   Finally
@@ -472,7 +473,7 @@ End Sub
     m_ProjectDate = New DateTime
     m__ProjectIsActiveIsNull = False
     m_ProjectIsActive = False
-    If Me.Transaction Is Nothing Then
+    If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
       Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(SampleTrackingSystemDK.DeklaritTransaction.TransactionSlotName)), IDbTransaction)
     End If
   

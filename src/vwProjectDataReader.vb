@@ -211,7 +211,7 @@ End Function
   m_WhereString = ""
   lV8strProj = ""
   lV9strProj = ""
-  If Transaction Is Nothing Then
+  If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
     Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(SampleTrackingSystemDK.DeklaritTransaction.TransactionSlotName)), IDbTransaction)
   End If
 End Sub

@@ -307,6 +307,7 @@ Public Class vwSampleByProjectIDDataAdapter
     Public Overridable Function GetRecordCount(ByVal intProjectID As System.Int32) As Integer Implements IvwSampleByProjectIDDataAdapter.GetRecordCount
         Dim result As Integer
         Try
+            Me.Initialize()
             SetFillParameters(intProjectID)
             ' The count uses only the project ID. Filter and paging are not applied, so this
             ' is the total for the whole project.
@@ -629,7 +630,7 @@ Public Class vwSampleByProjectIDDataAdapter
         m_ProjectName = ""
         ' An explicit Transaction takes precedence. Otherwise the one stored in the thread's
         ' named data slot is used, which may be Nothing.
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub

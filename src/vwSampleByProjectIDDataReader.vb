@@ -245,7 +245,7 @@ Public Class vwSampleByProjectIDDataReader
         m_Closed = False
         scmdbuf = ""
         m_WhereString = ""
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub

@@ -195,6 +195,7 @@ Public Class vwSampleCheckDataAdapter
     Public Overridable Function GetRecordCount(ByVal strSampleNo As String) As Integer Implements IvwSampleCheckDataAdapter.GetRecordCount
         Dim rowCount As Integer
         Try
+            Initialize()
             SetFillParameters(strSampleNo)
             rowCount = GetInternalRecordCount(strSampleNo)
         Finally
@@ -454,7 +455,7 @@ Public Class vwSampleCheckDataAdapter
         m_ProjectName = ""
         m__ProjectIDIsNull = False
         m_ProjectID = 0
-        If (Transaction Is Nothing) Then
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub
@@ -652,7 +653,7 @@ Public Class vwSampleCheckDataReader
         m_Closed = False
         scmdbuf = ""
         m_WhereString = ""
-        If (Transaction Is Nothing) Then
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -370,7 +370,7 @@ Public Class vwSampleDataAdapter
 #Region "Count RecordCount"
 
 	''' <summary>
-	''' Does not call Initialize, so it uses whatever Transaction is already set.
+	''' Calls Initialize first, so the count joins the thread's transaction as a fill does.
 	''' </summary>
 	Public Overridable Overloads Function GetRecordCount(ByVal strSampleNo as String, _
 								ByVal strSampleName as String, _
@@ -379,6 +379,7 @@ Public Class vwSampleDataAdapter
 								ByVal dtStartDate as DateTime, _
 								ByVal dtEndDate as DateTime ) as Integer Implements IvwSampleDataAdapter.GetRecordCount
 		Try
+			Initialize()
 			SetFillParameters(strSampleNo, strSampleName, strProjectName, strSampleLocation, dtStartDate, dtEndDate)
 			Return GetInternalRecordCount(strSampleNo, strSampleName, strProjectName, strSampleLocation, dtStartDate, dtEndDate )
 		Finally
@@ -729,7 +730,7 @@ AV13dtEndD = DateTime.MinValue
 		m_IsActive = False
 		' With no Transaction set, the one stored in the thread's DeKlarit transaction slot is
 		' used, so fills run inside that transaction.
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			'	use the thread transaction
 			Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
 		End If

@@ -258,7 +258,7 @@ Public Class vwSampleDataReader
         lV11strSam = ""
         ' An explicitly set Transaction wins. Otherwise the one stored in the thread's named data
         ' slot is used.
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(SampleTrackingSystemDK.DeklaritTransaction.TransactionSlotName))
         End If
     End Sub

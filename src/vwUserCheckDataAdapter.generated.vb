@@ -314,6 +314,7 @@ Public Class vwUserCheckDataAdapter
    Public Overridable Function GetRecordCount(ByVal strUserNo As String, ByVal blnUserIsActive As Boolean) As Integer Implements IvwUserCheckDataAdapter.GetRecordCount
 
       Try
+         Initialize()
          SetFillParameters(strUserNo, blnUserIsActive)
          Return GetInternalRecordCount(strUserNo, blnUserIsActive)
       Finally
@@ -546,9 +547,9 @@ Public Class vwUserCheckDataAdapter
       m_UserPassword = ""
       m__UserIsActiveIsNull = False
       m_UserIsActive = False
-      ' A transaction taken from the thread slot stays in Transaction for all later calls on this
-      ' instance.
-      If Transaction Is Nothing Then
+      ' A transaction taken from the thread slot stays in Transaction until it ends; then the
+      ' slot is read again.
+      If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
          Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
       End If
    End Sub

@@ -236,7 +236,7 @@ Public Class vwUserCheckDataReader
       scmdbuf = ""
       m_WhereString = ""
       
-      If Transaction Is Nothing Then
+      If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
          Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
       End If
    End Sub

@@ -422,6 +422,7 @@ Public Class vwUserDataAdapter
     ByVal strUserNo As String, _
     ByVal blnUserIsActive As Boolean) As Integer Implements IvwUserDataAdapter.GetRecordCount
         Try
+            Initialize()
             SetFillParameters( _
             strUserName, _
             strUserNo, _
@@ -734,9 +735,9 @@ Public Class vwUserDataAdapter
 
         ' ### Special initializer for transaction support. You can change its behavior if you have again ###
         ' ### the problem you had before adding automated transaction support ###
-        If Transaction Is Nothing Then
-            ' Only an unset Transaction is taken from the thread slot, so one set by the caller
-            ' wins. Fill obtains connDefault with this transaction, which is why Initialize runs
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
+            ' Only an unset or ended Transaction is taken from the thread slot, so one set by the
+            ' caller wins. Fill obtains connDefault with this transaction, which is why Initialize runs
             ' before it.
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If

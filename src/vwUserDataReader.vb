@@ -314,9 +314,9 @@ Public Class vwUserDataReader
         lV9strUser = ""
 		' ### Special initializer for transaction support. You can change its behavior if you have again ###
 		' ### the problem you had before adding automated transaction support ###
-		If Transaction Is Nothing Then
-			' Only an unset Transaction is taken from the thread slot, so one set by the caller
-			' wins.
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
+			' Only an unset or ended Transaction is taken from the thread slot, so one set by the
+			' caller wins.
 			Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 

@@ -359,6 +359,7 @@ Public Class vwUserGetByNameExactDataAdapter
 		Implements IvwUserGetByNameExactDataAdapter.GetRecordCount
 
 		Try
+			Initialize()
 			SetFillParameters(strUserName)
 			Return GetInternalRecordCount(strUserName)
 		Finally
@@ -742,9 +743,9 @@ Public Class vwUserGetByNameExactDataAdapter
 		m__UserNameIsNull = False
 		m_UserName = ""
 
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			' The thread's transaction is used only while none has been set. Once set, it
-			' stays for later calls on this instance.
+			' stays for later calls on this instance until it ends.
 			Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 	End Sub

@@ -338,8 +338,8 @@ Public Class vwUserGetByNameExactDataReader
         scmdbuf = ""
         m_WhereString = ""
 
-        ' The thread's transaction is used only while none has been set on this reader.
-        If Transaction Is Nothing Then
+        ' The thread's transaction is used only while none that is still open has been set.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

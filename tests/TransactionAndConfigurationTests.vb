@@ -24,6 +24,40 @@ Public Class TransactionAndConfigurationTests
     End Sub
 
     <Fact>
+    Public Sub InstancesJoinEachNewTransactionOfTheThread()
+        Using db As New TestDatabase()
+            Dim p = db.AddProject("P1", "Alpha"), u = db.AddUser("U1", "Ann")
+            Dim projects As IProjectDataAdapter = db.Factory.GetProjectDataAdapter()
+            Dim byProject As IvwSampleByProjectIDDataAdapter = db.Factory.GetvwSampleByProjectIDDataAdapter()
+            Dim byName As New vwProjectByNameDataReader()
+            Dim samples As New vwSampleDataReader()
+            Dim seen As New List(Of Integer)
+            For Each name As String In {"Beta", "Gamma"}
+                Dim tx As Deklarit.Data.IDeklaritTransaction = db.Factory.GetDeklaritTransaction()
+                Try
+                    db.AddProject(name, name)
+                    db.AddSample(name, p, u)
+                    seen.Add(projects.GetRecordCount())
+                    seen.Add(byProject.GetRecordCount(p))
+                    Dim ds As New vwSampleByProjectIDDataSet()
+                    byProject.Fill(ds, p)
+                    seen.Add(ds.Sample.Count)
+                    Dim byNameRows As New DataTable(), sampleRows As New DataTable()
+                    byNameRows.Load(byName.Open(name))
+                    byName.Close()
+                    sampleRows.Load(samples.Open("", "", "Alpha", "", #5/1/2024#, #5/20/2024#))
+                    samples.Close()
+                    seen.Add(byNameRows.Rows.Count)
+                    seen.Add(sampleRows.Rows.Count)
+                Finally
+                    tx.Commit()
+                End Try
+            Next
+            Assert.Equal({2, 1, 1, 1, 1, 3, 2, 2, 1, 2}, seen)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UpdateOfARowThatAnotherTransactionHoldsIsLocked()
         Using db As New TestDatabase()
             db.AddSample("S1", db.AddProject("P1", "One"), db.AddUser("U1", "One"))
