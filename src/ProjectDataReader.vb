@@ -29,6 +29,8 @@ Public Class ProjectDataReader
 	Dim ProjectSelect5 As IDataReader
 
 	Private Sub init_reader()
+		' Releases what an earlier Open left open.
+		Dispose()
 		Initialize()
 		dsDefault = New DataStore(New SqlServer2005Handler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
 		m_Disposed = False
@@ -87,7 +89,7 @@ Public Class ProjectDataReader
 				' Nested Finally blocks close the connection and dispose the data store even
 				' if closing the reader throws.
 				Try
-					connDefault.Close()
+					If Not connDefault Is Nothing Then connDefault.Close()
 				Finally
 					Cleanup()
 				End Try
@@ -100,7 +102,7 @@ Public Class ProjectDataReader
 	End Sub
 
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If Not dsDefault Is Nothing Then dsDefault.Dispose()
 	End Sub
 
 	Private Sub Initialize()

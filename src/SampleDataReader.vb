@@ -33,6 +33,8 @@ Public Class SampleDataReader
     ''' again after Dispose.
     ''' </summary>
     Private Sub init_reader()
+        ' Releases what an earlier Open left open.
+        Dispose()
         Initialize()
         dsDefault = New DataStore(New Deklarit.Data.SqlServer2005Handler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
         m_Disposed = False
@@ -168,7 +170,7 @@ Public Class SampleDataReader
                 ' Nested Finally blocks mean the DataStore is still disposed if closing the reader
                 ' or the connection throws.
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -184,7 +186,7 @@ Public Class SampleDataReader
     End Sub
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()

@@ -20,6 +20,8 @@ Public Class UserDataReader
     Private UserSelect5 As System.Data.IDataReader
 
     Private Sub init_reader()
+        ' Releases what an earlier Open left open.
+        Dispose()
         Initialize()
         dsDefault = New DataStore(New Deklarit.Data.SqlServer2005Handler(), "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
         m_Disposed = False
@@ -81,7 +83,7 @@ Public Class UserDataReader
                 End If
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -94,7 +96,7 @@ Public Class UserDataReader
     End Sub
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()

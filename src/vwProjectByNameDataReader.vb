@@ -23,6 +23,8 @@ Public Class vwProjectByNameDataReader
 
 
     Private Sub init_reader()
+        ' Releases what an earlier Open left open.
+        Dispose()
         Initialize()
         orderString = GetOrderString(Order, True)
         reverseOrderString = GetOrderString(Order, False)
@@ -99,10 +101,10 @@ Public Class vwProjectByNameDataReader
             ' The nested Finally blocks make sure the connection close and the store disposal are
             ' still attempted if an earlier step throws.
             Try
-                ProjectSelect3.Close()
+                If Not ProjectSelect3 Is Nothing Then ProjectSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -170,7 +172,7 @@ Public Class vwProjectByNameDataReader
 
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()

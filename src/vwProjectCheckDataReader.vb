@@ -45,6 +45,8 @@ Public Class vwProjectCheckDataReader
 	''' opened again after Dispose.
 	''' </summary>
 	Private Sub init_reader()
+		' Releases what an earlier Open left open.
+		Dispose()
 		Initialize()
 		orderString = GetOrderString(Order, True)
 		reverseOrderString = GetOrderString(Order, False)
@@ -76,8 +78,7 @@ Public Class vwProjectCheckDataReader
 	''' </param>
 	''' <returns>IDataReader object</returns>
 	Public Function Open(ByVal strProjectNo As String, ByVal blnIsActive As Boolean) As IDataReader
-		' Open replaces the previous command, reader and DataStore without closing them. Call
-		' Close or Dispose before opening again.
+		' Open first closes the previous command, reader and DataStore, then replaces them.
 		init_reader()
 
 		m_Closed = False
@@ -112,12 +113,12 @@ Public Class vwProjectCheckDataReader
 			m_Disposed = True
 			Try
 #Region " Close and dispose open database objects "
-				ProjectSelect3.Close()
+				If Not ProjectSelect3 Is Nothing Then ProjectSelect3.Close()
 #End Region
 			Finally
 				Try
 #Region " Close and dispose open database connections "
-					connDefault.Close()
+					If Not connDefault Is Nothing Then connDefault.Close()
 #End Region
 				Finally
 					Cleanup()
@@ -186,7 +187,7 @@ Public Class vwProjectCheckDataReader
 
 	Protected Sub Cleanup()
 #Region " Close and dispose open database objects "
-		dsDefault.Dispose()
+		If Not dsDefault Is Nothing Then dsDefault.Dispose()
 #End Region
 	End Sub
 

@@ -49,6 +49,8 @@ End Sub
 
     Private Sub init_reader()
         
+  ' Releases what an earlier Open left open.
+  Dispose()
   Initialize()
   'We will re-calculate the order string, taking into account that the user could have modified the Order
   orderString = GetOrderString(Order, True)
@@ -100,10 +102,10 @@ End Function
   If Not m_Disposed Then
     m_Disposed = True
     Try
-      ProjectSelect3.Close()
+      If Not ProjectSelect3 Is Nothing Then ProjectSelect3.Close()
     Finally
       Try
-        Me.connDefault.Close()
+        If Not Me.connDefault Is Nothing Then Me.connDefault.Close()
       Finally
         Cleanup
       End Try
@@ -202,7 +204,7 @@ End Function
     ' Cleanup procedure
     Protected Sub Cleanup()
         
-    dsDefault.Dispose()
+    If Not dsDefault Is Nothing Then dsDefault.Dispose()
   End Sub
     Private Sub Initialize()
   m_Disposed = False

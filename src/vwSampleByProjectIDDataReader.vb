@@ -59,6 +59,8 @@ Public Class vwSampleByProjectIDDataReader
 
     Private Sub init_reader()
 
+        ' Releases what an earlier Open left open.
+        Dispose()
         Initialize()
         Me.orderString = GetOrderString(Order, True)
         Me.reverseOrderString = GetOrderString(Order, False)
@@ -125,10 +127,10 @@ Public Class vwSampleByProjectIDDataReader
             Try
                 ' The nested Finally blocks close the connection and dispose the data store
                 ' even when an earlier step throws.
-                Me.SampleSelect3.Close()
+                If Not Me.SampleSelect3 Is Nothing Then Me.SampleSelect3.Close()
             Finally
                 Try
-                    Me.connDefault.Close()
+                    If Not Me.connDefault Is Nothing Then Me.connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -225,7 +227,7 @@ Public Class vwSampleByProjectIDDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
 #Region " Variable Declarations "

@@ -490,6 +490,8 @@ Public Class vwSampleCheckDataReader
     End Sub
 
     Private Sub init_reader()
+        ' Releases what an earlier Open left open.
+        Dispose()
         Initialize()
         orderString = GetOrderString(Order, True)
         reverseOrderString = GetOrderString(Order, False)
@@ -539,10 +541,10 @@ Public Class vwSampleCheckDataReader
         If m_Disposed = False Then
             m_Disposed = True
             Try
-                SampleSelect3.Close()
+                If Not SampleSelect3 Is Nothing Then SampleSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -645,7 +647,7 @@ Public Class vwSampleCheckDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()

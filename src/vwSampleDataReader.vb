@@ -36,6 +36,8 @@ Public Class vwSampleDataReader
     End Sub
 
     Private Sub init_reader()
+        ' Releases what an earlier Open left open.
+        Me.Dispose()
         Me.Initialize()
 
         ' Recomputed on every Open so that an Order assigned after construction takes effect.
@@ -118,10 +120,10 @@ Public Class vwSampleDataReader
             ' The nested Finally blocks still close the connection and dispose the store if
             ' closing the reader throws.
             Try
-                SampleSelect3.Close()
+                If Not SampleSelect3 Is Nothing Then SampleSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Me.Cleanup()
                 End Try
@@ -229,7 +231,7 @@ Public Class vwSampleDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     Dim dsDefault As Deklarit.Data.DataStore

@@ -52,6 +52,8 @@ Public Class vwUserCheckDataReader
    End Sub
    Private Sub init_reader()
 
+      ' Releases what an earlier Open left open.
+      Dispose()
       Initialize()
       orderString = GetOrderString(Me.Order, True)
       reverseOrderString = GetOrderString(Me.Order, False)
@@ -109,10 +111,10 @@ Public Class vwUserCheckDataReader
       If Not m_Disposed Then
          m_Disposed = True
          Try
-            UserSelect3.Close()
+            If Not UserSelect3 Is Nothing Then UserSelect3.Close()
          Finally
             Try
-               connDefault.Close()
+               If Not connDefault Is Nothing Then connDefault.Close()
             Finally
                Cleanup()
             End Try
@@ -223,7 +225,7 @@ Public Class vwUserCheckDataReader
    End Function
 
    Protected Sub Cleanup()
-      dsDefault.Dispose()
+      If Not dsDefault Is Nothing Then dsDefault.Dispose()
    End Sub
 
    ''' <summary>

@@ -153,6 +153,8 @@ Public Class vwUserDataReader
     ''' </summary>
     Private Sub init_reader()
         ' ### Initialization of necessary attributes ###
+        ' Releases what an earlier Open left open.
+        Dispose()
         Initialize()
         ' ### Initialization of internal variables (orders) ###
         orderString = GetOrderString(Me.Order, True)
@@ -229,10 +231,10 @@ Public Class vwUserDataReader
         If Not m_Disposed Then
             m_Disposed = True
             Try
-                UserSelect3.Close()
+                If Not UserSelect3 Is Nothing Then UserSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     ' ### Cleanup allocated objects, if they still need to be allocated ###
                     Cleanup()
@@ -303,7 +305,7 @@ Public Class vwUserDataReader
 #End Region
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 	Private Sub Initialize()
         m_Disposed = False

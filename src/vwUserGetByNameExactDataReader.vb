@@ -84,6 +84,8 @@ Public Class vwUserGetByNameExactDataReader
     '----------------------------------------------------------------------
     Private Sub init_reader()
         ' Initialize the reader
+        ' Releases what an earlier Open left open.
+        Dispose()
         Initialize()
 
         ' Compute the order strings
@@ -140,9 +142,8 @@ Public Class vwUserGetByNameExactDataReader
     ByVal strUserName As String) _
     As IDataReader
 
-        ' Each Open builds a new datastore and replaces the connection, command and reader
-        ' fields. Dispose releases only the latest ones and is re-armed here, so dispose
-        ' before opening again.
+        ' Each Open releases the earlier connection, command and reader, builds a new
+        ' datastore and replaces those fields. Dispose is re-armed here.
         init_reader()
         m_Closed = False
 
@@ -186,13 +187,13 @@ Public Class vwUserGetByNameExactDataReader
         If Not m_Disposed Then
             m_Disposed = True
             ' The nested Finally blocks still close the connection and dispose the datastore
-            ' when an earlier step throws. Call Dispose only after Open, since the reader and
-            ' connection fields are Nothing before it.
+            ' when an earlier step throws. Before Open the reader and connection are Nothing,
+            ' and there is nothing to close.
             Try
-                UserSelect3.Close()
+                If Not UserSelect3 Is Nothing Then UserSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -325,7 +326,7 @@ Public Class vwUserGetByNameExactDataReader
     ' Cleanup whatever may be left open
     Protected Sub Cleanup()
         ' The datastore is created anew by each Open, so it is disposed here and not reused.
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     '-----------------------------------------------------------------------------------------

@@ -252,6 +252,9 @@ Public Class ReaderTests
             v.Dispose()
             Assert.True(dr.IsClosed)
             v.Close()
+            For Each unopened As IDisposable In New IDisposable() {New ProjectDataReader(), New UserDataReader(), New SampleDataReader(), New vwProjectByNameDataReader(), New vwProjectCheckDataReader(), New vwProjectDataReader(), New vwSampleByProjectIDDataReader(), New vwSampleCheckDataReader(), New vwSampleDataReader(), New vwUserCheckDataReader(), New vwUserDataReader(), New vwUserGetByNameExactDataReader()}
+                unopened.Dispose()
+            Next
             ' A reader or connection left open would keep the write below waiting on its lock.
             Assert.Equal(2, db.Execute("UPDATE [Project] SET [ProjectName] = 'Beta'"))
         End Using
