@@ -737,8 +737,8 @@ Public Class vwUserDataAdapter
         ' ### the problem you had before adding automated transaction support ###
         If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' Only an unset or ended Transaction is taken from the thread slot, so one set by the
-            ' caller wins. Fill obtains connDefault with this transaction, which is why Initialize runs
-            ' before it.
+            ' caller wins. Fill obtains connDefault with this transaction, which is why Initialize
+            ' runs before it.
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub
