@@ -430,7 +430,7 @@ Public Class ProjectDataAdapter
         End If
         ' Set before execution so that the insert reports duplicate keys through the command's
         ' error handling.
-        cmProjectInsert.ErrorMask = cmProjectInsert.ErrorMask Or ErrorMask.MaskDuplicates
+        cmProjectInsert.ErrorMask = cmProjectInsert.ErrorMask Or ErrorMask.DupKey
         cmProjectInsert.SetParameter(0, rowProject.Item("ProjectNo"))
         cmProjectInsert.SetParameter(1, rowProject.Item("ProjectName"))
         cmProjectInsert.SetParameterDateTimeObject(2, rowProject.Item("ProjectDate"))
@@ -486,7 +486,7 @@ Public Class ProjectDataAdapter
         End If
         ' A foreign key violation is masked so it shows up in ForeignKeyError and can be
         ' checked below.
-        cmDelete.ErrorMask = cmDelete.ErrorMask Or ErrorMask.MaskForeignKeyViolation
+        cmDelete.ErrorMask = cmDelete.ErrorMask Or ErrorMask.ForeignKey
         cmDelete.SetParameter(0, rowProject.Item("ProjectID"))
         cmDelete.ExecuteStmt()
         If cmDelete.ForeignKeyError Then

@@ -1192,7 +1192,7 @@ Public Class SampleDataAdapter
 		End If
 		' A foreign-key error from the DELETE is reported through ForeignKeyError instead of
 		' failing immediately.
-		sblCmdSample.ErrorMask = CType(sblCmdSample.ErrorMask, DeklaritDB.ErrorMask) Or DeklaritDB.ErrorMask.ForeignKey
+		sblCmdSample.ErrorMask = sblCmdSample.ErrorMask Or DeklaritDB.ErrorMask.ForeignKey
 
 		sblCmdSample.SetParameter(0, rowSample.Item("SampleID"))
 		sblCmdSample.ExecuteStmt()

@@ -326,7 +326,7 @@ Public Class UserDataAdapter
             cmUserInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserIsActive", DbType.Boolean))
         End If
 
-        cmUserInsert.ErrorMask = cmUserInsert.ErrorMask Or ErrorMask.DuplicateKeyError
+        cmUserInsert.ErrorMask = cmUserInsert.ErrorMask Or ErrorMask.DupKey
 
         cmUserInsert.SetParameter(0, rowUser("UserNo"))
         cmUserInsert.SetParameter(1, rowUser("UserName"))
@@ -374,7 +374,7 @@ Public Class UserDataAdapter
             cmUserDelete.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserID", DbType.Int32))
         End If
 
-        cmUserDelete.ErrorMask = cmUserDelete.ErrorMask Or ErrorMask.ForeignKeyError
+        cmUserDelete.ErrorMask = cmUserDelete.ErrorMask Or ErrorMask.ForeignKey
         cmUserDelete.SetParameter(0, rowUser("UserID"))
         cmUserDelete.ExecuteStmt()
 

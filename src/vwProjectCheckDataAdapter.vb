@@ -287,7 +287,7 @@ Public Class vwProjectCheckDataAdapter
 		cmProjectSelect1.SetParameter(0, strProjectNo)
 		cmProjectSelect1.SetParameter(1, blnIsActive)
 
-		cmProjectSelect1.ErrorMask = cmProjectSelect1.ErrorMask Or ErrorMask.AllowNoRowsAffected
+		cmProjectSelect1.ErrorMask = cmProjectSelect1.ErrorMask Or ErrorMask.NoRows
 		ProjectSelect1 = cmProjectSelect1.FetchData()
 		' A NULL in the count column is read as zero.
 		If ProjectSelect1.IsDBNull(0) Then
@@ -394,7 +394,7 @@ Public Class vwProjectCheckDataAdapter
 		cmProjectSelect2.SetParameter(0, AV8strProj)
 		cmProjectSelect2.SetParameter(1, AV9blnIsAc)
 
-		cmProjectSelect2.ErrorMask = cmProjectSelect2.ErrorMask Or ErrorMask.AllowNoRowsAffected
+		cmProjectSelect2.ErrorMask = cmProjectSelect2.ErrorMask Or ErrorMask.NoRows
 		ProjectSelect2 = cmProjectSelect2.FetchData()
 		i = 0
 		' The loop stops after maxRows rows, even if the reader has more.

@@ -97,7 +97,7 @@ Public Class vwProjectCheckDataReader
 		End If
 		cmProjectSelect3.SetParameter(0, strProjectNo)
 		cmProjectSelect3.SetParameter(1, blnIsActive)
-		cmProjectSelect3.ErrorMask = cmProjectSelect3.ErrorMask Or ErrorMask.AllowNoRowsAffected
+		cmProjectSelect3.ErrorMask = cmProjectSelect3.ErrorMask Or ErrorMask.NoRows
 		' Outside a transaction the configured reader behavior applies. Inside one,
 		' CommandBehavior.Default is used.
 		ProjectSelect3 = cmProjectSelect3.ExecuteReader(IIf((daCurrentTransaction Is Nothing), Configuration.ReaderCommandBehavior, CommandBehavior.Default))

@@ -262,7 +262,7 @@ End Function
   cmProjectSelect1.SetParameter(0, lV8strProj)
   cmProjectSelect1.SetParameter(1, lV9strProj)
   cmProjectSelect1.SetParameter(2, blnIsActive)
-  cmProjectSelect1.ErrorMask = cmProjectSelect1.ErrorMask Or ErrorMask.NO_RECORDS
+  cmProjectSelect1.ErrorMask = cmProjectSelect1.ErrorMask Or ErrorMask.NoRows
   ProjectSelect1 = cmProjectSelect1.FetchData()
 
   If ProjectSelect1.IsDBNull(0) Then
@@ -365,7 +365,7 @@ End Function
   cmProjectSelect2.SetParameter(0, lV8strProj)
   cmProjectSelect2.SetParameter(1, lV9strProj)
   cmProjectSelect2.SetParameter(2, Me.AV10blnIsA)
-  cmProjectSelect2.ErrorMask = cmProjectSelect2.ErrorMask Or ErrorMask.NO_RECORDS
+  cmProjectSelect2.ErrorMask = cmProjectSelect2.ErrorMask Or ErrorMask.NoRows
   ProjectSelect2 = cmProjectSelect2.FetchData
 
   Dim iCount As Integer = 0

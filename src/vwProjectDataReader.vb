@@ -92,7 +92,7 @@ End Sub
   cmProjectSelect3.SetParameter(0, lV8strProj)
   cmProjectSelect3.SetParameter(1, lV9strProj)
   cmProjectSelect3.SetParameter(2, blnIsActive)
-  cmProjectSelect3.ErrorMask = cmProjectSelect3.ErrorMask Or ErrorMask.NO_RECORDS
+  cmProjectSelect3.ErrorMask = cmProjectSelect3.ErrorMask Or ErrorMask.NoRows
   ProjectSelect3 = cmProjectSelect3.ExecuteReader(IIf(daCurrentTransaction Is Nothing, Configuration.ReaderCommandBehavior, CommandBehavior.Default))
   Return ProjectSelect3
 End Function

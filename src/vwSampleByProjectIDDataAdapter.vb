@@ -331,7 +331,7 @@ Public Class vwSampleByProjectIDDataAdapter
         End If
         ' SetParameter(0, ...) relies on @intProjectID being the only parameter, at index 0.
         Me.cmSampleSelect1.SetParameter(0, intProjectID)
-        Me.cmSampleSelect1.ErrorMask = Me.cmSampleSelect1.ErrorMask Or Deklarit.Data.ErrorMask.ZeroRows
+        Me.cmSampleSelect1.ErrorMask = Me.cmSampleSelect1.ErrorMask Or Deklarit.Data.ErrorMask.NoRows
         Me.SampleSelect1 = Me.cmSampleSelect1.FetchData()
         If Me.SampleSelect1.IsDBNull(0) Then
             Me.m_RecordCount = 0
@@ -476,7 +476,7 @@ Public Class vwSampleByProjectIDDataAdapter
         End If
         ' The parameter value comes from AV8intProj, which is set by the public fill methods.
         Me.cmSampleSelect2.SetParameter(0, AV8intProj)
-        Me.cmSampleSelect2.ErrorMask = Me.cmSampleSelect2.ErrorMask Or Deklarit.Data.ErrorMask.ZeroRows
+        Me.cmSampleSelect2.ErrorMask = Me.cmSampleSelect2.ErrorMask Or Deklarit.Data.ErrorMask.NoRows
         ' FetchData leaves the first row current. HasMoreRows is then refreshed from Read() at
         ' the end of each pass.
         Me.SampleSelect2 = Me.cmSampleSelect2.FetchData()

@@ -107,7 +107,7 @@ Public Class vwSampleByProjectIDDataReader
         End If
         ' The project ID goes in as parameter 0, never into the SQL text.
         Me.cmSampleSelect3.SetParameter(0, intProjectID)
-        Me.cmSampleSelect3.ErrorMask = Me.cmSampleSelect3.ErrorMask Or Deklarit.Data.ErrorMask.ZeroRows
+        Me.cmSampleSelect3.ErrorMask = Me.cmSampleSelect3.ErrorMask Or Deklarit.Data.ErrorMask.NoRows
         Me.SampleSelect3 = Me.cmSampleSelect3.ExecuteReader(IIf(Me.daCurrentTransaction Is Nothing, Configuration.ReaderCommandBehavior, CommandBehavior.Default))
         ' The returned reader stays open. The caller must call Close or Dispose to release the
         ' reader, the connection and the data store.

@@ -221,7 +221,7 @@ Public Class vwSampleCheckDataAdapter
 
         cmSampleSelect1.SetParameter(0, strSampleNo)
         cmSampleSelect1.ErrorMask = cmSampleSelect1.ErrorMask Or _
-                ErrorMask.AllowZeroRowsChanged
+                ErrorMask.NoRows
 
         SampleSelect1 = cmSampleSelect1.FetchData()
 
@@ -310,7 +310,7 @@ Public Class vwSampleCheckDataAdapter
 
         cmSampleSelect2.SetParameter(0, AV8strSamp)
         cmSampleSelect2.ErrorMask = cmSampleSelect2.ErrorMask Or _
-                ErrorMask.AllowZeroRowsChanged
+                ErrorMask.NoRows
 
         SampleSelect2 = cmSampleSelect2.FetchData()
 
@@ -531,7 +531,7 @@ Public Class vwSampleCheckDataReader
 
         cmSampleSelect3.SetParameter(0, strSampleNo)
         cmSampleSelect3.ErrorMask = cmSampleSelect3.ErrorMask Or _
-                ErrorMask.AllowZeroRowsChanged
+                ErrorMask.NoRows
 
         SampleSelect3 = cmSampleSelect3.ExecuteReader(CType(IIf(daCurrentTransaction Is Nothing, Configuration.ReaderCommandBehavior, CommandBehavior.Default), CommandBehavior))
         Return SampleSelect3

@@ -433,7 +433,7 @@ End Function
 		cmSampleSelect1.SetParameterDateObject(3, dtStartDate)
 		cmSampleSelect1.SetParameterDateObject(4, dtEndDate)
 		cmSampleSelect1.SetParameter(5, lV11strSam)
-		cmSampleSelect1.ErrorMask = CType(cmSampleSelect1.ErrorMask Or CType(1, ErrorMask), ErrorMask)
+		cmSampleSelect1.ErrorMask = cmSampleSelect1.ErrorMask Or ErrorMask.NoRows
           SampleSelect1 =  cmSampleSelect1.FetchData
 
 			' A NULL count is read as 0.
@@ -573,7 +573,7 @@ End Function
 		cmSampleSelect2.SetParameterDateObject(4, AV13dtEndD)
 		cmSampleSelect2.SetParameter(5, lV11strSam)
 
-		cmSampleSelect2.ErrorMask = CType(cmSampleSelect2.ErrorMask Or CType(1, ErrorMask), ErrorMask)
+		cmSampleSelect2.ErrorMask = cmSampleSelect2.ErrorMask Or ErrorMask.NoRows
           SampleSelect2 =  cmSampleSelect2.FetchData
 		
 		recCounter = 0

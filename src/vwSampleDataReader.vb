@@ -102,7 +102,7 @@ Public Class vwSampleDataReader
         cmSampleSelect3.SetParameterDateObject(4, dtEndDate)
         cmSampleSelect3.SetParameter(5, lV11strSam)
 
-        cmSampleSelect3.ErrorMask = cmSampleSelect3.ErrorMask Or ErrorMask.eReportIfNoRecordsAffected
+        cmSampleSelect3.ErrorMask = cmSampleSelect3.ErrorMask Or ErrorMask.NoRows
 
         ' Outside a transaction the configured reader behavior applies. Inside one,
         ' CommandBehavior.Default is used, so closing the reader leaves the transaction's

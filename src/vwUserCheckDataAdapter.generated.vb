@@ -338,7 +338,7 @@ Public Class vwUserCheckDataAdapter
       End If
       cmUserSelect1.SetParameter(0, strUserNo)
       cmUserSelect1.SetParameter(1, blnUserIsActive)
-      cmUserSelect1.ErrorMask = (cmUserSelect1.ErrorMask Or Deklarit.Data.ErrorMask.NoMoreRows)
+      cmUserSelect1.ErrorMask = (cmUserSelect1.ErrorMask Or Deklarit.Data.ErrorMask.NoRows)
       UserSelect1 = cmUserSelect1.FetchData
       ' A null count is treated as zero rows.
       If UserSelect1.IsDBNull(0) Then
@@ -460,7 +460,7 @@ Public Class vwUserCheckDataAdapter
 			End If
 			.SetParameter(0, AV8strUser)
 			.SetParameter(1, AV9blnUser)
-			.ErrorMask = (.ErrorMask Or Deklarit.Data.ErrorMask.NoMoreRows)
+			.ErrorMask = (.ErrorMask Or Deklarit.Data.ErrorMask.NoRows)
 			UserSelect2 = .FetchData()
 		End With
 

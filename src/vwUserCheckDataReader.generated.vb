@@ -94,7 +94,7 @@ Public Class vwUserCheckDataReader
 			End If
 			.SetParameter(0, strUserNo)
 			.SetParameter(1, blnUserIsActive)
-			.ErrorMask = (.ErrorMask Or Deklarit.Data.ErrorMask.NoMoreRows)
+			.ErrorMask = (.ErrorMask Or Deklarit.Data.ErrorMask.NoRows)
 			' The configured behavior applies only outside a transaction. Inside one, Default
 			' leaves the connection open when the reader closes.
 			UserSelect3 = .ExecuteReader(IIf(daCurrentTransaction Is Nothing, Configuration.ReaderCommandBehavior, CommandBehavior.Default))

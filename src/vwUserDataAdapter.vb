@@ -477,7 +477,7 @@ Public Class vwUserDataAdapter
         cmUserSelect1.SetParameter(1, blnUserIsActive)
         cmUserSelect1.SetParameter(2, lV9strUser)
         ' ### Activates errormask, for standard and custom error handling ###
-        cmUserSelect1.ErrorMask = cmUserSelect1.ErrorMask Or CType(1, Deklarit.Data.ErrorMask)
+        cmUserSelect1.ErrorMask = cmUserSelect1.ErrorMask Or Deklarit.Data.ErrorMask.NoRows
         ' ### Executes query with parameters previously set ###
         UserSelect1 = cmUserSelect1.FetchData()
 
@@ -608,7 +608,7 @@ Public Class vwUserDataAdapter
         cmUserSelect2.SetParameter(1, AV10blnUse)
         cmUserSelect2.SetParameter(2, lV9strUser)
         ' ### Activates errormask, for standard and custom error handling ###
-        cmUserSelect2.ErrorMask = cmUserSelect2.ErrorMask Or CType(1, Deklarit.Data.ErrorMask)
+        cmUserSelect2.ErrorMask = cmUserSelect2.ErrorMask Or Deklarit.Data.ErrorMask.NoRows
         ' ### Executes query with parameters previously set ###
         UserSelect2 = cmUserSelect2.FetchData()
         ' ### Necessary initializations ###

@@ -210,7 +210,7 @@ Public Class vwUserDataReader
         cmUserSelect3.SetParameter(1, blnUserIsActive)
         cmUserSelect3.SetParameter(2, lV9strUser)
         ' ### Activates errormask, for standard and custom error handling ###
-        cmUserSelect3.ErrorMask = cmUserSelect3.ErrorMask Or CType(1, Deklarit.Data.ErrorMask)
+        cmUserSelect3.ErrorMask = cmUserSelect3.ErrorMask Or Deklarit.Data.ErrorMask.NoRows
         ' ### Executes query with parameters previously set ###
         UserSelect3 = cmUserSelect3.ExecuteReader( _
             IIf(daCurrentTransaction Is Nothing, Config.ReaderCommandBehavior, CommandBehavior.Default))

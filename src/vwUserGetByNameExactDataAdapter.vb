@@ -391,7 +391,7 @@ Public Class vwUserGetByNameExactDataAdapter
 			Then cmUserSelect1.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@strUserName", DbType.AnsiString, 50))
 
 		cmUserSelect1.SetParameter(0, strUserName)
-		cmUserSelect1.ErrorMask = cmUserSelect1.ErrorMask Or ErrorMask.NoDataFoundException
+		cmUserSelect1.ErrorMask = cmUserSelect1.ErrorMask Or ErrorMask.NoRows
 		UserSelect1 = cmUserSelect1.FetchData()
 
 		' A NULL count is read as 0.
@@ -603,7 +603,7 @@ Public Class vwUserGetByNameExactDataAdapter
 
 		' Bound from AV8strUser, not from the fill parameter array.
 		cmUserSelect2.SetParameter(0, AV8strUser)
-		cmUserSelect2.ErrorMask = cmUserSelect2.ErrorMask Or ErrorMask.NoDataFoundException
+		cmUserSelect2.ErrorMask = cmUserSelect2.ErrorMask Or ErrorMask.NoRows
 		UserSelect2 = cmUserSelect2.FetchData()
 
 		Dim iCpt As Integer = 0

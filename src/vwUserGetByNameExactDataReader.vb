@@ -161,7 +161,7 @@ Public Class vwUserGetByNameExactDataReader
         Then cmUserSelect3.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@strUserName", DbType.AnsiString, 50))
 
         cmUserSelect3.SetParameter(0, strUserName)
-        cmUserSelect3.ErrorMask = cmUserSelect3.ErrorMask Or ErrorMask.NoDataFoundException
+        cmUserSelect3.ErrorMask = cmUserSelect3.ErrorMask Or ErrorMask.NoRows
         ' With no transaction, the configured ReaderCommandBehavior is used; inside a
         ' transaction it is always CommandBehavior.Default.
         UserSelect3 = cmUserSelect3.ExecuteReader(IIf(daCurrentTransaction Is Nothing, Configuration.ReaderCommandBehavior, CommandBehavior.Default))
