@@ -102,8 +102,7 @@ Public Class ProjectDataAdapter
         Get
             ' A new empty collection is made on every read, so mappings added to it are not
             ' kept.
-            Dim tableMappingsCollection As New DataTableMappingCollection()
-            Return tableMappingsCollection
+            Return New DataTableMappingCollection()
         End Get
     End Property
 

@@ -126,35 +126,29 @@ Public Class SampleDataReader
     ''' </summary>
     Public Function DeleteByUserID(ByVal userID As Integer) As Integer
         init_reader()
-        Dim rc As Integer = 0
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
         cmSampleDelete2 = connDefault.GetCommand("DELETE FROM [Sample]  WHERE [UserID] = @UserID", False)
         If cmSampleDelete2.IDbCommand.Parameters.Count = 0 Then cmSampleDelete2.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserID", DbType.Int32))
         cmSampleDelete2.SetParameter(0, userID)
-        rc = cmSampleDelete2.ExecuteStmt()
-        Return rc
+        Return cmSampleDelete2.ExecuteStmt()
     End Function
 
     Public Function DeleteByProjectID(ByVal projectID As Integer) As Integer
         init_reader()
-        Dim rc As Integer = 0
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
         cmSampleDelete3 = connDefault.GetCommand("DELETE FROM [Sample]  WHERE [ProjectID] = @ProjectID", False)
         If cmSampleDelete3.IDbCommand.Parameters.Count = 0 Then cmSampleDelete3.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@ProjectID", DbType.Int32))
         cmSampleDelete3.SetParameter(0, projectID)
-        rc = cmSampleDelete3.ExecuteStmt()
-        Return rc
+        Return cmSampleDelete3.ExecuteStmt()
     End Function
 
     Public Function DeleteBySampleParentID(ByVal sampleParentID As Long) As Integer
         init_reader()
-        Dim rc As Integer = 0
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
         cmSampleDelete4 = connDefault.GetCommand("DELETE FROM [Sample]  WHERE [SampleParentID] = @SampleParentID", False)
         If cmSampleDelete4.IDbCommand.Parameters.Count = 0 Then cmSampleDelete4.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleParentID", DbType.Int64))
         cmSampleDelete4.SetParameter(0, sampleParentID)
-        rc = cmSampleDelete4.ExecuteStmt()
-        Return rc
+        Return cmSampleDelete4.ExecuteStmt()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

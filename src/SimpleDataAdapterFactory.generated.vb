@@ -100,8 +100,7 @@ Public  Class SimpleDataAdapterFactory
          ' while Nothing passes through and is stored as Nothing. The context is process-wide,
          ' so the change affects every factory and adapter that reads
          ' EnterpriseLibrary.Instance.
-         Dim cs As Microsoft.Practices.EnterpriseLibrary.Common.Configuration.IConfigurationSource = CType(Value, Microsoft.Practices.EnterpriseLibrary.Common.Configuration.IConfigurationSource)
-         EnterpriseLibrary.Instance.ConfigurationContext = cs
+         EnterpriseLibrary.Instance.ConfigurationContext = CType(Value, Microsoft.Practices.EnterpriseLibrary.Common.Configuration.IConfigurationSource)
       End Set
    End Property
 

@@ -59,8 +59,7 @@ Public Class UserDataAdapter
 
     Public ReadOnly Property TableMappings() As System.Data.ITableMappingCollection Implements System.Data.IDataAdapter.TableMappings
         Get
-            Dim lreturnValue As New DataTableMappingCollection()
-            Return lreturnValue
+            Return New DataTableMappingCollection()
         End Get
     End Property
 

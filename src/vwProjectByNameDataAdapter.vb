@@ -109,8 +109,7 @@ Public Class vwProjectByNameDataAdapter
     ReadOnly Property TableMappings() As System.Data.ITableMappingCollection Implements System.Data.IDataAdapter.TableMappings
         Get
             ' A new empty collection is built on each call, so mappings added to it are not kept.
-            Dim tableMappingCollection__1 As System.Data.Common.DataTableMappingCollection = New System.Data.Common.DataTableMappingCollection
-            Return tableMappingCollection__1
+            Return New System.Data.Common.DataTableMappingCollection()
         End Get
     End Property
 

@@ -358,8 +358,7 @@ Public Class vwProjectByNameDataSet
 
 
         Public Function NewProjectRow() As ProjectRow
-            Dim rowProjectRow As ProjectRow = DirectCast(Me.NewRow, ProjectRow)
-            Return rowProjectRow
+            Return DirectCast(Me.NewRow, ProjectRow)
         End Function
 
 

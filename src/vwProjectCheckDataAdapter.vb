@@ -149,9 +149,7 @@ Public Class vwProjectCheckDataAdapter
 	ReadOnly Property TableMappings() As ITableMappingCollection Implements IDataAdapter.TableMappings
 		Get
 			' Get the table mappings
-			Dim tableMappingCollection As New DataTableMappingCollection()
-
-			Return tableMappingCollection
+			Return New DataTableMappingCollection()
 		End Get
 	End Property
 
@@ -254,15 +252,13 @@ Public Class vwProjectCheckDataAdapter
 	End Function
 
 	Public Overridable Function GetRecordCount(ByVal strProjectNo As String, ByVal blnIsActive As Boolean) As Integer Implements IvwProjectCheckDataAdapter.GetRecordCount
-		Dim _GetRecordCount As Integer
 		Try
 			Initialize()
 			SetFillParameters(strProjectNo, blnIsActive)
-			_GetRecordCount = GetInternalRecordCount(strProjectNo, blnIsActive)
+			Return GetInternalRecordCount(strProjectNo, blnIsActive)
 		Finally
 			Cleanup()
 		End Try
-		Return _GetRecordCount
 	End Function
 
 	''' <summary>

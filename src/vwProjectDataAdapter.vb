@@ -137,8 +137,7 @@ End Function
 
     Public ReadOnly Property TableMappings() As System.Data.ITableMappingCollection Implements System.Data.IDataAdapter.TableMappings
         Get
-            Dim t As New System.Data.Common.DataTableMappingCollection()
-            Return t
+            Return New System.Data.Common.DataTableMappingCollection()
         End Get
     End Property
 
@@ -230,15 +229,13 @@ End Function
 End Function
 
     Public Overridable Overloads Function GetRecordCount(ByVal strProjectNo As String, ByVal strProjectName As String, ByVal blnIsActive As Boolean) As Integer Implements IvwProjectDataAdapter.GetRecordCount
-        Dim retRecordCount As Integer
   Try
     Initialize()
     SetFillParameters(strProjectNo, strProjectName, blnIsActive)
-    retRecordCount = GetInternalRecordCount(strProjectNo, strProjectName, blnIsActive)
+    Return GetInternalRecordCount(strProjectNo, strProjectName, blnIsActive)
   Finally
     Cleanup
   End Try
-  Return retRecordCount
 End Function
 
     Private Function GetInternalRecordCount(ByVal strProjectNo As String, ByVal strProjectName As String, ByVal blnIsActive As Boolean) As Integer

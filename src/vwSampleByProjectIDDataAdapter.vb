@@ -183,8 +183,7 @@ Public Class vwSampleByProjectIDDataAdapter
         Get
             ' A new empty collection is returned on each call, so mappings added to it are not
             ' kept.
-            Dim DAMappings As New DataTableMappingCollection
-            Return DAMappings
+            Return New DataTableMappingCollection()
 
         End Get
     End Property
@@ -305,17 +304,15 @@ Public Class vwSampleByProjectIDDataAdapter
     ''' </summary>
     ''' <returns>Returns an integer value.</returns>
     Public Overridable Function GetRecordCount(ByVal intProjectID As System.Int32) As Integer Implements IvwSampleByProjectIDDataAdapter.GetRecordCount
-        Dim result As Integer
         Try
             Me.Initialize()
             SetFillParameters(intProjectID)
             ' The count uses only the project ID. Filter and paging are not applied, so this
             ' is the total for the whole project.
-            result = GetInternalRecordCount(intProjectID)
+            Return GetInternalRecordCount(intProjectID)
         Finally
             Cleanup()
         End Try
-        Return result
     End Function
 
     Private Function GetInternalRecordCount(ByVal intProjectID As System.Int32) As Integer

@@ -124,8 +124,7 @@ Public Class vwSampleCheckDataAdapter
 
     Public ReadOnly Property TableMappings() As System.Data.ITableMappingCollection Implements System.Data.IDataAdapter.TableMappings
         Get
-            Dim oa As New DataTableMappingCollection
-            Return oa
+            Return New DataTableMappingCollection()
         End Get
     End Property
 
@@ -193,16 +192,13 @@ Public Class vwSampleCheckDataAdapter
     End Function
 
     Public Overridable Function GetRecordCount(ByVal strSampleNo As String) As Integer Implements IvwSampleCheckDataAdapter.GetRecordCount
-        Dim rowCount As Integer
         Try
             Initialize()
             SetFillParameters(strSampleNo)
-            rowCount = GetInternalRecordCount(strSampleNo)
+            Return GetInternalRecordCount(strSampleNo)
         Finally
             Cleanup()
         End Try
-
-        Return rowCount
     End Function
 
     Private Function GetInternalRecordCount(ByVal strSampleNo As String) As Integer

@@ -201,8 +201,7 @@ Public Class vwSampleDataAdapter
 	System.Data.IDataAdapter.TableMappings
 		Get
 			' A new empty collection is returned on each call, so mappings added to it are lost.
-			Dim tableMappingsCollection As New System.Data.Common.DataTableMappingCollection
-			Return tableMappingsCollection
+			Return New System.Data.Common.DataTableMappingCollection()
 		End Get
 	End Property
 

@@ -196,8 +196,7 @@ Public Class vwUserCheckDataAdapter
    ''' </summary>
    Public ReadOnly Property TableMappings() As ITableMappingCollection Implements IDataAdapter.TableMappings
       Get
-         Dim map As New DataTableMappingCollection
-         Return map
+         Return New DataTableMappingCollection()
       End Get
    End Property
 

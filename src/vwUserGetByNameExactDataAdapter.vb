@@ -201,9 +201,7 @@ Public Class vwUserGetByNameExactDataAdapter
 		Get
 			' A new empty collection is built on each call, so mappings added to it are not
 			' kept.
-			Dim dtcollection As DataTableMappingCollection
-			dtcollection = New DataTableMappingCollection()
-			Return dtcollection
+			Return New DataTableMappingCollection()
 		End Get
 	End Property
 

@@ -404,8 +404,7 @@ Public Class UserDataTable
         End Sub
 
         Public Function NewUserRow() As UserRow
-            Dim rowUserRow As UserRow = CType(Me.NewRow, UserRow)
-            Return rowUserRow
+            Return CType(Me.NewRow, UserRow)
         End Function
 
         ''' <summary>
