@@ -340,7 +340,7 @@ Public Class ProjectDataAdapter
             m__ProjectDateOriginal = rowProject("ProjectDate")
             m__ProjectIsActiveOriginal = rowProject("ProjectIsActive")
         End If
-        _Gxremove = CBool(rowProject.RowState = DataRowState.Deleted)
+        _Gxremove = rowProject.RowState = DataRowState.Deleted
         If _Gxremove Then
             ' The deleted row itself is left alone. Later steps use the copy returned here, so
             ' ProjectID can be read and Delete() is called on the copy.

@@ -272,7 +272,7 @@ Public Class SampleDataAdapter
 	''' <remarks></remarks>
 	Public Overridable Overloads Function Fill(ByVal dataSet As SampleDataSet, ByVal sampleID As Long) As Integer Implements ISampleDataAdapter.Fill
 		' Unlike FillBySampleID, a missing row here is an error rather than a False result.
-		If FillBySampleID(dataSet, sampleID) = False Then
+		If Not FillBySampleID(dataSet, sampleID) Then
 			Throw New SampleNotFoundException(String.Format(Globalization.CultureInfo.InvariantCulture, messageResourceManager.GetString("inex"), _
 			 resourceManagerTables.GetString("Sample")))
 		End If
@@ -454,9 +454,9 @@ Public Class SampleDataAdapter
 		SampleSelect1 = cmSampleSelect1.FetchData
 		' Returns 0 when the first column is DBNull.
 		If SampleSelect1.IsDBNull(0) Then
-			recordCount = CInt(0)
+			recordCount = 0
 		Else
-			recordCount = CInt(SampleSelect1.GetInt32(0))
+			recordCount = SampleSelect1.GetInt32(0)
 		End If
 		SampleSelect1.Close()
 		Return recordCount
@@ -555,9 +555,9 @@ Public Class SampleDataAdapter
 		cmSampleSelect2.SetParameter(0, projectID)
 		SampleSelect2 = cmSampleSelect2.FetchData
 		If SampleSelect2.IsDBNull(0) Then
-			recordCount = CInt(0)
+			recordCount = 0
 		Else
-			recordCount = CInt(SampleSelect2.GetInt32(0))
+			recordCount = SampleSelect2.GetInt32(0)
 		End If
 		SampleSelect2.Close()
 		Return recordCount
@@ -656,9 +656,9 @@ Public Class SampleDataAdapter
 		cmSampleSelect3.SetParameter(0, sampleParentID)
 		SampleSelect3 = cmSampleSelect3.FetchData
 		If SampleSelect3.IsDBNull(0) Then
-			recordCount = CInt(0)
+			recordCount = 0
 		Else
-			recordCount = CInt(SampleSelect3.GetInt32(0))
+			recordCount = SampleSelect3.GetInt32(0)
 		End If
 		SampleSelect3.Close()
 		Return recordCount
@@ -738,9 +738,9 @@ Public Class SampleDataAdapter
 		cmSampleSelect4 = connDefault.GetCommand("SELECT COUNT(*) FROM [Sample] WITH (NOLOCK) ", False)
 		SampleSelect4 = cmSampleSelect4.FetchData
 		If SampleSelect4.IsDBNull(0) Then
-			recordCount = CInt(0)
+			recordCount = 0
 		Else
-			recordCount = CInt(SampleSelect4.GetInt32(0))
+			recordCount = SampleSelect4.GetInt32(0)
 		End If
 		SampleSelect4.Close()
 		Return recordCount
@@ -910,7 +910,7 @@ Public Class SampleDataAdapter
 			End If
 			foreignCmdSampleParentID.SetParameter(0, rowSample("SampleParentID"))
 			Dim foreignReaderSampleParentID As IDataReader = foreignCmdSampleParentID.FetchData()
-			If Not foreignCmdSampleParentID.HasMoreRows AndAlso Not (0 = rowSample.SampleParentID) Then
+			If Not foreignCmdSampleParentID.HasMoreRows AndAlso rowSample.SampleParentID <> 0 Then
 				foreignReaderSampleParentID.Close()
 				Throw New SampleForeignKeyNotFoundException(String.Format(Globalization.CultureInfo.InvariantCulture, messageResourceManager.GetString("inex"), _
 				 resourceManagerTables.GetString("Sample")))
@@ -968,7 +968,7 @@ Public Class SampleDataAdapter
 		LclSampleReader1 = pkCmdSample.FetchData()
 
 		If pkCmdSample.HasMoreRows Then
-			RcdFound1 = CShort(1)
+			RcdFound1 = 1
 			rowSample.Item("SampleID") = dsDefault.Db.GetInt64(LclSampleReader1, 0)
 			rowSample.Item("SampleNo") = dsDefault.Db.GetString(LclSampleReader1, 1)
 			rowSample.Item("SampleName") = dsDefault.Db.GetString(LclSampleReader1, 2)
@@ -989,7 +989,7 @@ Public Class SampleDataAdapter
 			Me.Gx_mode = StatementType.Select
 			Me.Gx_mode = sMode1
 		Else
-			RcdFound1 = CShort(0)
+			RcdFound1 = 0
 		End If
 		LclSampleReader1.Close()
 	End Sub
@@ -1645,7 +1645,7 @@ Public Class SampleDataAdapter
 		messageResourceManager = Deklarit.Utils.ResourceManager.Instance
 		resourceManagerTables = New System.Resources.ResourceManager("Tables", System.Reflection.Assembly.GetExecutingAssembly())
 		' Member variables
-		RcdFound1 = CShort(0)
+		RcdFound1 = 0
 		'generic stuff
 		scmdbuf = ""
 		recordCount = 0

@@ -165,7 +165,7 @@ Public Class UserDataAdapter
     Private Function GetInternalRecordCount() As Integer
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 
-        cmUserSelect1 = CType(connDefault.GetCommand("SELECT COUNT(*) FROM [User] WITH (NOLOCK) ", False), ReadWriteCommand)
+        cmUserSelect1 = connDefault.GetCommand("SELECT COUNT(*) FROM [User] WITH (NOLOCK) ", False)
         UserSelect1 = cmUserSelect1.FetchData()
 
         If UserSelect1.IsDBNull(0) Then
@@ -264,7 +264,7 @@ Public Class UserDataAdapter
 
     Private Sub GetByPrimaryKey()
         'Load key
-        Dim cmUserSelect2 As ReadWriteCommand = CType(connDefault.GetCommand("SELECT [UserID], [UserNo], [UserName], [UserPassword], [UserIsActive] FROM [User] WITH (NOLOCK) WHERE [UserID] = @UserID ", False), ReadWriteCommand)
+        Dim cmUserSelect2 As ReadWriteCommand = connDefault.GetCommand("SELECT [UserID], [UserNo], [UserName], [UserPassword], [UserIsActive] FROM [User] WITH (NOLOCK) WHERE [UserID] = @UserID ", False)
         Dim UserSelect2 As IDataReader
         If cmUserSelect2.IDbCommand.Parameters.Count = 0 Then
             cmUserSelect2.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserID", DbType.Int32))
@@ -294,7 +294,7 @@ Public Class UserDataAdapter
         Dim cmUserSelect3 As ReadWriteCommand
         Dim UserSelect3 As IDataReader
         If Not (Gx_mode = StatementType.Insert) Then
-            cmUserSelect3 = CType(connDefault.GetCommand("SELECT [UserID], [UserNo], [UserName], [UserPassword], [UserIsActive] FROM [User] WITH (UPDLOCK) WHERE [UserID] = @UserID ", False), ReadWriteCommand)
+            cmUserSelect3 = connDefault.GetCommand("SELECT [UserID], [UserNo], [UserName], [UserPassword], [UserIsActive] FROM [User] WITH (UPDLOCK) WHERE [UserID] = @UserID ", False)
             If cmUserSelect3.IDbCommand.Parameters.Count = 0 Then
                 cmUserSelect3.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserID", DbType.Int32))
             End If
@@ -316,7 +316,7 @@ Public Class UserDataAdapter
     Private Sub InsertUser()
         CheckOptimisticConcurrencyUser()
         AfterConfirmUser()
-        Dim cmUserInsert As ReadWriteCommand = CType(connDefault.GetCommand("INSERT INTO [User] ([UserNo], [UserName], [UserPassword], [UserIsActive]) VALUES (@UserNo, @UserName, @UserPassword, @UserIsActive); SELECT SCOPE_IDENTITY()", False), ReadWriteCommand)
+        Dim cmUserInsert As ReadWriteCommand = connDefault.GetCommand("INSERT INTO [User] ([UserNo], [UserName], [UserPassword], [UserIsActive]) VALUES (@UserNo, @UserName, @UserPassword, @UserIsActive); SELECT SCOPE_IDENTITY()", False)
 
         If cmUserInsert.IDbCommand.Parameters.Count = 0 Then
             cmUserInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserNo", DbType.AnsiString, 50))
@@ -343,7 +343,7 @@ Public Class UserDataAdapter
         CheckOptimisticConcurrencyUser()
         AfterConfirmUser()
 
-        Dim cmUserUpdate As ReadWriteCommand = CType(connDefault.GetCommand("UPDATE [User] SET [UserNo]=@UserNo, [UserName]=@UserName, [UserPassword]=@UserPassword, [UserIsActive]=@UserIsActive  WHERE [UserID] = @UserID", False), ReadWriteCommand)
+        Dim cmUserUpdate As ReadWriteCommand = connDefault.GetCommand("UPDATE [User] SET [UserNo]=@UserNo, [UserName]=@UserName, [UserPassword]=@UserPassword, [UserIsActive]=@UserIsActive  WHERE [UserID] = @UserID", False)
 
         If cmUserUpdate.IDbCommand.Parameters.Count = 0 Then
             cmUserUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserNo", DbType.AnsiString, 50))
@@ -368,7 +368,7 @@ Public Class UserDataAdapter
         CheckOptimisticConcurrencyUser()
         AfterConfirmUser()
 
-        Dim cmUserDelete As ReadWriteCommand = CType(connDefault.GetCommand("DELETE FROM [User]  WHERE [UserID] = @UserID", False), ReadWriteCommand)
+        Dim cmUserDelete As ReadWriteCommand = connDefault.GetCommand("DELETE FROM [User]  WHERE [UserID] = @UserID", False)
         If cmUserDelete.IDbCommand.Parameters.Count = 0 Then
             cmUserDelete.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserID", DbType.Int32))
         End If
@@ -393,7 +393,7 @@ Public Class UserDataAdapter
     Private Sub CheckDeleteErrorsUser()
         'Check verifying strong relations
         'Del relate
-        Dim cmUserSelect5 As ReadWriteCommand = CType(connDefault.GetCommand("SELECT TOP 1 [SampleID] FROM [Sample] WITH (NOLOCK) WHERE [UserID] = @UserID ", False), ReadWriteCommand)
+        Dim cmUserSelect5 As ReadWriteCommand = connDefault.GetCommand("SELECT TOP 1 [SampleID] FROM [Sample] WITH (NOLOCK) WHERE [UserID] = @UserID ", False)
         Dim UserSelect5 As IDataReader
         If cmUserSelect5.IDbCommand.Parameters.Count = 0 Then
             cmUserSelect5.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserID", DbType.Int32))

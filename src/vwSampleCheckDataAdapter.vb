@@ -311,7 +311,7 @@ Public Class vwSampleCheckDataAdapter
         SampleSelect2 = cmSampleSelect2.FetchData()
 
         Dim extracted As Integer = 0
-        Do While cmSampleSelect2.HasMoreRows AndAlso (CType(extracted = CType(maxRows, Integer), Boolean) = False)
+        Do While cmSampleSelect2.HasMoreRows AndAlso extracted <> maxRows
 
             m_SampleID = dsDefault.Db.GetInt64(SampleSelect2, 0, m__SampleIDIsNull)
             m_SampleNo = dsDefault.Db.GetString(SampleSelect2, 1, m__SampleNoIsNull)
@@ -327,16 +327,16 @@ Public Class vwSampleCheckDataAdapter
 
             ' Add the row to memory and to the dataset.
             rowSample = vwSampleCheckSet.Sample.NewSampleRow()
-            rowSample.Item("SampleID") = CType(IIf(m__SampleIDIsNull, Convert.DBNull, m_SampleID), Object)
-            rowSample.Item("SampleNo") = CType(IIf(m__SampleNoIsNull, Convert.DBNull, m_SampleNo), Object)
-            rowSample.Item("SampleName") = CType(IIf(m__SampleNameIsNull, Convert.DBNull, m_SampleName), Object)
-            rowSample.Item("SampleParentID") = CType(IIf(m__SampleParentIDIsNull, Convert.DBNull, m_SampleParentID), Object)
-            rowSample.Item("SampleBarCode") = CType(IIf(m__SampleBarCodeIsNull, Convert.DBNull, m_SampleBarCode), Object)
-            rowSample.Item("SampleDate") = CType(IIf(m__SampleDateIsNull, Convert.DBNull, m_SampleDate), Object)
-            rowSample.Item("SampleLocation") = CType(IIf(m__SampleLocationIsNull, Convert.DBNull, m_SampleLocation), Object)
-            rowSample.Item("SampleNotes") = CType(IIf(m__SampleNotesIsNull, Convert.DBNull, m_SampleNotes), Object)
-            rowSample.Item("ProjectName") = CType(IIf(m__ProjectNameIsNull, Convert.DBNull, m_ProjectName), Object)
-            rowSample.Item("ProjectID") = CType(IIf(m__ProjectIDIsNull, Convert.DBNull, m_ProjectID), Object)
+            rowSample.Item("SampleID") = IIf(m__SampleIDIsNull, Convert.DBNull, m_SampleID)
+            rowSample.Item("SampleNo") = IIf(m__SampleNoIsNull, Convert.DBNull, m_SampleNo)
+            rowSample.Item("SampleName") = IIf(m__SampleNameIsNull, Convert.DBNull, m_SampleName)
+            rowSample.Item("SampleParentID") = IIf(m__SampleParentIDIsNull, Convert.DBNull, m_SampleParentID)
+            rowSample.Item("SampleBarCode") = IIf(m__SampleBarCodeIsNull, Convert.DBNull, m_SampleBarCode)
+            rowSample.Item("SampleDate") = IIf(m__SampleDateIsNull, Convert.DBNull, m_SampleDate)
+            rowSample.Item("SampleLocation") = IIf(m__SampleLocationIsNull, Convert.DBNull, m_SampleLocation)
+            rowSample.Item("SampleNotes") = IIf(m__SampleNotesIsNull, Convert.DBNull, m_SampleNotes)
+            rowSample.Item("ProjectName") = IIf(m__ProjectNameIsNull, Convert.DBNull, m_ProjectName)
+            rowSample.Item("ProjectID") = IIf(m__ProjectIDIsNull, Convert.DBNull, m_ProjectID)
             AddRowSample()
             extracted += 1 ' for cursor processing.
             cmSampleSelect2.HasMoreRows = SampleSelect2.Read()

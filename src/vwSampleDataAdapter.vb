@@ -580,7 +580,7 @@ End Function
 	' recCounter never equals a negative maxRows, so in that case the loop reads to the end. The
 	' reader is taken as already on the first row, and Read is called only after each row has been
 	' copied.
-	While (CType(cmSampleSelect2.HasMoreRows, Boolean) AndAlso recCounter <> maxRows)
+	While (cmSampleSelect2.HasMoreRows AndAlso recCounter <> maxRows)
 			m_SampleID = dsDefault.Db.GetInt64(SampleSelect2, 0, m__SampleIDIsNull)
 			m_SampleNo = dsDefault.Db.GetString(SampleSelect2, 1, m__SampleNoIsNull)
 			m_SampleName = dsDefault.Db.GetString(SampleSelect2, 2, m__SampleNameIsNull)
@@ -609,7 +609,7 @@ End Function
 	        Call AddRowSample()
 
 	       recCounter = (recCounter + 1)
-	       cmSampleSelect2.HasMoreRows = CType(SampleSelect2.Read(), Boolean)            
+	       cmSampleSelect2.HasMoreRows = SampleSelect2.Read()            
 	End While
 		' Cleanup of cursor
 			SampleSelect2.Close

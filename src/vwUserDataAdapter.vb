@@ -629,11 +629,11 @@ Public Class vwUserDataAdapter
                 rowUser = vwUserSet.User.NewUserRow
                 ' When a null flag was set by the read above, DBNull is stored instead of the
                 ' buffer's default value.
-                rowUser("UserID") = IIf(m__UserIDIsNull, DBNull.Value, CType(m_UserID, Object))
-                rowUser("UserNo") = IIf(m__UserNoIsNull, DBNull.Value, CType(m_UserNo, Object))
-                rowUser("UserName") = IIf(m__UserNameIsNull, DBNull.Value, CType(m_UserName, Object))
-                rowUser("UserPassword") = IIf(m__UserPasswordIsNull, DBNull.Value, CType(m_UserPassword, Object))
-                rowUser("UserIsActive") = IIf(m__UserIsActiveIsNull, DBNull.Value, CType(m_UserIsActive, Object))
+                rowUser("UserID") = IIf(m__UserIDIsNull, DBNull.Value, m_UserID)
+                rowUser("UserNo") = IIf(m__UserNoIsNull, DBNull.Value, m_UserNo)
+                rowUser("UserName") = IIf(m__UserNameIsNull, DBNull.Value, m_UserName)
+                rowUser("UserPassword") = IIf(m__UserPasswordIsNull, DBNull.Value, m_UserPassword)
+                rowUser("UserIsActive") = IIf(m__UserIsActiveIsNull, DBNull.Value, m_UserIsActive)
 
 
                 AddRowUser()

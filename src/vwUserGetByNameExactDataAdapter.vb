@@ -615,10 +615,10 @@ Public Class vwUserGetByNameExactDataAdapter
 			rowUser = vwUserGetByNameExactSet.User.NewUserRow()
 
 			' A NULL column becomes DBNull in the row instead of the default 0 or "".
-			rowUser("UserID") = IIf(m__UserIDIsNull, CType(System.Convert.DBNull, Object), m_UserID)
+			rowUser("UserID") = IIf(m__UserIDIsNull, System.Convert.DBNull, m_UserID)
 
 
-			rowUser("UserName") = IIf(m__UserNameIsNull, CType(System.Convert.DBNull, Object), m_UserName)
+			rowUser("UserName") = IIf(m__UserNameIsNull, System.Convert.DBNull, m_UserName)
 
 			' AcceptChanges leaves each row Unchanged, so the dataset shows loaded rows, not
 			' pending inserts.
