@@ -62,17 +62,17 @@ Public Class vwProjectByNameDataAdapter
     ''' throws at Count.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
-        Dim ordes As OrderAttribute
+        Dim orderAttr As OrderAttribute
         Dim strResult As String = ""
         Dim strSeparator As String = ""
 		
         If ListOrder.Count > 0 Then strSeparator = " ORDER BY "
 
-        For Each ordes In ListOrder
-            If ordes.OrderAttributeAscending = AscendingOrder Then
-                strResult += strSeparator + " " + ordes.OrderAttributeString
+        For Each orderAttr In ListOrder
+            If orderAttr.OrderAttributeAscending = AscendingOrder Then
+                strResult += strSeparator + " " + orderAttr.OrderAttributeString
             Else
-                strResult += strSeparator + " " + ordes.OrderAttributeString + " DESC"
+                strResult += strSeparator + " " + orderAttr.OrderAttributeString + " DESC"
             End If
             ' Every column after the first is joined with a comma instead of the ORDER BY keyword.
             strSeparator = ", "

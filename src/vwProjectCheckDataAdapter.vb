@@ -102,19 +102,19 @@ Public Class vwProjectCheckDataAdapter
 	''' </summary>
 	Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 		Dim orderAttr As vwProjectCheckDataAdapter.OrderAttribute
-		Dim ret, comma As String
+		Dim ret, separator As String
 		ret = ""
-		comma = ""
+		separator = ""
 		If ListOrder.Count > 0 Then
-			comma = " ORDER BY "
+			separator = " ORDER BY "
 		End If
 		For Each orderAttr In ListOrder
 			If orderAttr.OrderAttributeAscending = AscendingOrder Then
-				ret = ret & comma & " " & orderAttr.OrderAttributeString
+				ret = ret & separator & " " & orderAttr.OrderAttributeString
 			Else
-				ret = ret & comma & " " & orderAttr.OrderAttributeString & " DESC"
+				ret = ret & separator & " " & orderAttr.OrderAttributeString & " DESC"
 			End If
-			comma = ", "
+			separator = ", "
 		Next
 		Return ret
 	End Function

@@ -98,22 +98,22 @@ End Sub
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
   Dim orderAttribute As OrderAttribute
   
-  Dim strTemp As String = ""
-  Dim strOrder As String = ""
+  Dim strResult As String = ""
+  Dim strSeparator As String = ""
   If listOrder.Count > 0 Then
-    strOrder = " ORDER BY "
+    strSeparator = " ORDER BY "
   End If
 
   For Each orderAttribute In listOrder
     If orderAttribute.OrderAttributeAscending = AscendingOrder Then
-      strTemp = strTemp + strOrder + " " + orderAttribute.OrderAttributeString
+      strResult = strResult + strSeparator + " " + orderAttribute.OrderAttributeString
     Else
-      strTemp = strTemp + strOrder + " " + orderAttribute.OrderAttributeString + " DESC"
+      strResult = strResult + strSeparator + " " + orderAttribute.OrderAttributeString + " DESC"
     End If
-    strOrder = ", "
+    strSeparator = ", "
   Next
 
-  Return strTemp
+  Return strResult
 End Function
 
     Public Property MissingMappingAction() As System.Data.MissingMappingAction Implements System.Data.IDataAdapter.MissingMappingAction

@@ -124,24 +124,24 @@ Public Class vwSampleByProjectIDDataAdapter
         ' True gives " ORDER BY  TM1.[ProjectID],  TM1.[SampleName] DESC".
         Dim orderAttr As OrderAttribute
         Dim orderByString As String = ""
-        Dim tempOrderByString As String = ""
+        Dim separator As String = ""
 
         ' An empty list yields an empty string, so the query then has no ORDER BY at all.
         If ListOrder.Count > 0 Then
-            tempOrderByString = " ORDER BY "
+            separator = " ORDER BY "
         End If
 
         For Each orderAttr In ListOrder
             ' With AscendingOrder False every direction flips: ascending attributes get DESC
             ' and descending ones lose it. That gives the reverse order.
             If orderAttr.OrderAttributeAscending = AscendingOrder Then
-                orderByString += tempOrderByString + " " + orderAttr.OrderAttributeString
+                orderByString += separator + " " + orderAttr.OrderAttributeString
             Else
-                orderByString += tempOrderByString + " " + orderAttr.OrderAttributeString + " DESC"
+                orderByString += separator + " " + orderAttr.OrderAttributeString + " DESC"
             End If
             ' After the first attribute the prefix becomes a comma, so all attributes join
             ' into one clause.
-            tempOrderByString = ", "
+            separator = ", "
         Next
 
         Return orderByString

@@ -166,20 +166,20 @@ Public Class vwSampleByProjectIDDataReader
     Public Overloads Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim orderAttr As OrderAttribute
         Dim orderByString As String = ""
-        Dim tempOrderByString As String = ""
+        Dim separator As String = ""
 
         If ListOrder.Count > 0 Then
-            tempOrderByString = " ORDER BY "
+            separator = " ORDER BY "
         End If
 
         For Each orderAttr In ListOrder
             ' With AscendingOrder False every direction flips, which gives the reverse order.
             If orderAttr.OrderAttributeAscending = AscendingOrder Then
-                orderByString += tempOrderByString + " " + orderAttr.OrderAttributeString
+                orderByString += separator + " " + orderAttr.OrderAttributeString
             Else
-                orderByString += tempOrderByString + " " + orderAttr.OrderAttributeString + " DESC"
+                orderByString += separator + " " + orderAttr.OrderAttributeString + " DESC"
             End If
-            tempOrderByString = ", "
+            separator = ", "
         Next
 
         Return orderByString

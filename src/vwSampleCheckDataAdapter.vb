@@ -89,21 +89,21 @@ Public Class vwSampleCheckDataAdapter
     End Property
 
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
-        Dim s As String = ""
+        Dim orderByString As String = ""
         Dim OrderSep As String = ""
         If ListOrder.Count > 0 Then
             OrderSep = " ORDER BY "
         End If
-        Dim Element As OrderAttribute
-        For Each Element In ListOrder
-            If Element.OrderAttributeAscending = AscendingOrder Then
-                s &= OrderSep & " " & Element.OrderAttributeString
+        Dim orderAttr As OrderAttribute
+        For Each orderAttr In ListOrder
+            If orderAttr.OrderAttributeAscending = AscendingOrder Then
+                orderByString &= OrderSep & " " & orderAttr.OrderAttributeString
             Else
-                s &= OrderSep & " " & Element.OrderAttributeString & " DESC"
+                orderByString &= OrderSep & " " & orderAttr.OrderAttributeString & " DESC"
             End If
             OrderSep = ", "
         Next
-        Return s
+        Return orderByString
     End Function
 
     Public Property MissingMappingAction() As System.Data.MissingMappingAction Implements System.Data.IDataAdapter.MissingMappingAction
@@ -562,21 +562,21 @@ Public Class vwSampleCheckDataReader
     End Property
 
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
-        Dim s As String = ""
+        Dim orderByString As String = ""
         Dim OrderSep As String = ""
         If ListOrder.Count > 0 Then
             OrderSep = " ORDER BY "
         End If
-        Dim Element As OrderAttribute
-        For Each Element In ListOrder
-            If Element.OrderAttributeAscending = AscendingOrder Then
-                s &= OrderSep & " " & Element.OrderAttributeString
+        Dim orderAttr As OrderAttribute
+        For Each orderAttr In ListOrder
+            If orderAttr.OrderAttributeAscending = AscendingOrder Then
+                orderByString &= OrderSep & " " & orderAttr.OrderAttributeString
             Else
-                s &= OrderSep & " " & Element.OrderAttributeString & " DESC"
+                orderByString &= OrderSep & " " & orderAttr.OrderAttributeString & " DESC"
             End If
             OrderSep = ", "
         Next
-        Return s
+        Return orderByString
     End Function
 
     Public Property Filter() As String

@@ -130,18 +130,18 @@ Public Class vwSampleDataAdapter
 	''' list must not be Nothing and must hold only OrderAttribute items.
 	''' </summary>
 	Public Shared Function GetOrderString(ByVal ListOrder as ArrayList, ByVal AscendingOrder as Boolean) As String
-		Dim sOrderItem As OrderAttribute
+		Dim orderAttr As OrderAttribute
 		Dim sOrder As String = ""
 		Dim sSep As String = ""
 
 		If ListOrder.Count > 0 then
 			sSep = " ORDER BY "
 		End If
-		For Each sOrderItem In ListOrder
-			If sOrderItem.OrderAttributeAscending = AscendingOrder then
-				sOrder = sOrder & sSep & " " & sOrderItem.OrderAttributeString
+		For Each orderAttr In ListOrder
+			If orderAttr.OrderAttributeAscending = AscendingOrder then
+				sOrder = sOrder & sSep & " " & orderAttr.OrderAttributeString
 			Else
-				sOrder = sOrder & sSep & " " & sOrderItem.OrderAttributeString & " DESC"
+				sOrder = sOrder & sSep & " " & orderAttr.OrderAttributeString & " DESC"
 			End If
 			sSep = ", "
 		Next

@@ -179,11 +179,11 @@ Public Class vwSampleDataReader
             separator = " ORDER BY "
         End If
 
-        For Each obj As OrderAttribute In ListOrder
-            If obj.OrderAttributeAscending = AscendingOrder Then
-                strOrder &= separator & " " & obj.OrderAttributeString
+        For Each orderAttr As OrderAttribute In ListOrder
+            If orderAttr.OrderAttributeAscending = AscendingOrder Then
+                strOrder &= separator & " " & orderAttr.OrderAttributeString
             Else
-                strOrder &= separator & " " & obj.OrderAttributeString & " DESC"
+                strOrder &= separator & " " & orderAttr.OrderAttributeString & " DESC"
             End If
             separator = ", "
         Next

@@ -93,7 +93,7 @@ Public Class vwUserDataAdapter
     ''' DESC" for True and " ORDER BY  TM1.[UserName] DESC,  TM1.[UserNo]" for False.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
-        Dim Order As OrderAttribute
+        Dim orderAttr As OrderAttribute
         Dim orderString As String = ""
         Dim sOrderSep As String = ""
 
@@ -103,11 +103,11 @@ Public Class vwUserDataAdapter
 
         ' Every item must be this class's OrderAttribute. Any other object, including
         ' vwUserDataReader.OrderAttribute, fails the cast in this loop.
-        For Each Order In ListOrder
-            If Order.OrderAttributeAscending = AscendingOrder Then
-                orderString = orderString & sOrderSep & " " & Order.OrderAttributeString
+        For Each orderAttr In ListOrder
+            If orderAttr.OrderAttributeAscending = AscendingOrder Then
+                orderString = orderString & sOrderSep & " " & orderAttr.OrderAttributeString
             Else
-                orderString = orderString & sOrderSep & " " & Order.OrderAttributeString & " DESC"
+                orderString = orderString & sOrderSep & " " & orderAttr.OrderAttributeString & " DESC"
             End If
             ' Only the first column gets " ORDER BY "; the rest are joined with ", ".
             sOrderSep = ", "

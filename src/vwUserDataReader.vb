@@ -257,7 +257,7 @@ Public Class vwUserDataReader
     ''' descending] gives " ORDER BY  TM1.[UserNo]".
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
-        Dim Order As OrderAttribute
+        Dim orderAttr As OrderAttribute
         Dim orderString As String = ""
         Dim sOrderSep As String = ""
 
@@ -265,11 +265,11 @@ Public Class vwUserDataReader
             sOrderSep = " ORDER BY "
         End If
 
-        For Each Order In ListOrder
-            If Order.OrderAttributeAscending = AscendingOrder Then
-                orderString = orderString & sOrderSep & " " & Order.OrderAttributeString
+        For Each orderAttr In ListOrder
+            If orderAttr.OrderAttributeAscending = AscendingOrder Then
+                orderString = orderString & sOrderSep & " " & orderAttr.OrderAttributeString
             Else
-                orderString = orderString & sOrderSep & " " & Order.OrderAttributeString & " DESC"
+                orderString = orderString & sOrderSep & " " & orderAttr.OrderAttributeString & " DESC"
             End If
             sOrderSep = ", "
         Next

@@ -140,21 +140,21 @@ Public Class vwUserGetByNameExactDataAdapter
 	''' <returns>A string that can be pasted in a SQL ORDER BY clause</returns>
 	Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 		' Every element must be an OrderAttribute, or the For Each cast fails at run time.
-		Dim oa As OrderAttribute
+		Dim orderAttr As OrderAttribute
 		Dim res As String = ""
 		Dim ordersep As String = ""
 
 		' An empty list returns "", so the caller's query has no ORDER BY at all.
 		If ListOrder.Count > 0 Then ordersep = " ORDER BY "
-		For Each oa In ListOrder
+		For Each orderAttr In ListOrder
 			' With AscendingOrder False every direction flips, which gives the reverse order.
 			' For [UserName asc, UserID desc] and True the result is " ORDER BY
 			' TM1.[UserName],  TM1.[UserID] DESC"; with False it is " ORDER BY  TM1.[UserName]
 			' DESC,  TM1.[UserID]".
-			If oa.OrderAttributeAscending = AscendingOrder Then
-				res += ordersep + " " + oa.OrderAttributeString
+			If orderAttr.OrderAttributeAscending = AscendingOrder Then
+				res += ordersep + " " + orderAttr.OrderAttributeString
 			Else
-				res += ordersep + " " + oa.OrderAttributeString + " DESC"
+				res += ordersep + " " + orderAttr.OrderAttributeString + " DESC"
 			End If
 			ordersep = ", "
 		Next

@@ -231,17 +231,17 @@ Public Class vwUserGetByNameExactDataReader
     ''' <param name="AscendingOrder">True for ascending orders, false for descending orders</param>
     ''' <returns>A string that can be pasted in a SQL ORDER BY clause</returns>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
-        Dim oa As OrderAttribute
+        Dim orderAttr As OrderAttribute
         Dim res As String = ""
         Dim ordersep As String = ""
 
         ' An empty list returns "", and AscendingOrder False flips every direction.
         If ListOrder.Count > 0 Then ordersep = " ORDER BY "
-        For Each oa In ListOrder
-            If oa.OrderAttributeAscending = AscendingOrder Then
-                res += ordersep + " " + oa.OrderAttributeString
+        For Each orderAttr In ListOrder
+            If orderAttr.OrderAttributeAscending = AscendingOrder Then
+                res += ordersep + " " + orderAttr.OrderAttributeString
             Else
-                res += ordersep + " " + oa.OrderAttributeString + " DESC"
+                res += ordersep + " " + orderAttr.OrderAttributeString + " DESC"
             End If
             ordersep = ", "
         Next
