@@ -32,7 +32,7 @@ Public Class SampleDataAdapter
 	''' </summary>
 	Private ReadOnly m_SelectString1 As String = "TM1.[SampleID], TM1.[SampleNo], TM1.[SampleName], TM1.[SampleBarCode], TM1.[SampleDate], TM1.[SampleLocation], TM1.[SampleNotes], TM1.[SampleCustomField1], TM1.[SampleCustomField2], TM1.[SampleCustomField3], TM1.[SampleCustomField4], TM1.[SampleCustomField5], TM1.[IsActive], TM1.[ProjectID], TM1.[UserID], TM1.[SampleParentID] AS SampleParentID"
 	Dim _Gxremove As Boolean
-	Dim _Condition As Boolean
+	Dim rowChanged As Boolean
 
 	''' <summary>
 	''' Contains the run time context based on which the adapter is executing
@@ -959,39 +959,39 @@ Public Class SampleDataAdapter
 		' Loads one row by SampleID into rowSample. RcdFound1 becomes 1 if the row exists and
 		' 0 if not.
 		Dim pkCmdSample As Deklarit.Data.ReadWriteCommand = connDefault.GetCommand("SELECT [SampleID], [SampleNo], [SampleName], [SampleBarCode], [SampleDate], [SampleLocation], [SampleNotes], [SampleCustomField1], [SampleCustomField2], [SampleCustomField3], [SampleCustomField4], [SampleCustomField5], [IsActive], [ProjectID], [UserID], [SampleParentID] AS SampleParentID FROM [Sample] WITH (NOLOCK) WHERE [SampleID] = @SampleID ", False)
-		Dim LclSampleReader1 As IDataReader
+		Dim SampleGetByPrimaryKey As IDataReader
 
 		If pkCmdSample.IDbCommand.Parameters.Count = 0 Then
 			pkCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleID", DbType.Int64))
 		End If
 		pkCmdSample.SetParameter(0, rowSample.Item("SampleID"))
-		LclSampleReader1 = pkCmdSample.FetchData()
+		SampleGetByPrimaryKey = pkCmdSample.FetchData()
 
 		If pkCmdSample.HasMoreRows Then
 			RcdFound1 = 1
-			rowSample.Item("SampleID") = dsDefault.Db.GetInt64(LclSampleReader1, 0)
-			rowSample.Item("SampleNo") = dsDefault.Db.GetString(LclSampleReader1, 1)
-			rowSample.Item("SampleName") = dsDefault.Db.GetString(LclSampleReader1, 2)
-			rowSample.Item("SampleBarCode") = dsDefault.Db.GetString(LclSampleReader1, 3)
-			rowSample.Item("SampleDate") = dsDefault.Db.GetDateTime(LclSampleReader1, 4)
-			rowSample.Item("SampleLocation") = dsDefault.Db.GetString(LclSampleReader1, 5)
-			rowSample.Item("SampleNotes") = dsDefault.Db.GetString(LclSampleReader1, 6)
-			rowSample.Item("SampleCustomField1") = dsDefault.Db.GetString(LclSampleReader1, 7)
-			rowSample.Item("SampleCustomField2") = dsDefault.Db.GetString(LclSampleReader1, 8)
-			rowSample.Item("SampleCustomField3") = dsDefault.Db.GetString(LclSampleReader1, 9)
-			rowSample.Item("SampleCustomField4") = dsDefault.Db.GetString(LclSampleReader1, 10)
-			rowSample.Item("SampleCustomField5") = dsDefault.Db.GetString(LclSampleReader1, 11)
-			rowSample.Item("IsActive") = dsDefault.Db.GetBoolean(LclSampleReader1, 12)
-			rowSample.Item("ProjectID") = dsDefault.Db.GetInt32(LclSampleReader1, 13)
-			rowSample.Item("UserID") = dsDefault.Db.GetInt32(LclSampleReader1, 14)
-			rowSample.Item("SampleParentID") = dsDefault.Db.GetInt64(LclSampleReader1, 15)
+			rowSample.Item("SampleID") = dsDefault.Db.GetInt64(SampleGetByPrimaryKey, 0)
+			rowSample.Item("SampleNo") = dsDefault.Db.GetString(SampleGetByPrimaryKey, 1)
+			rowSample.Item("SampleName") = dsDefault.Db.GetString(SampleGetByPrimaryKey, 2)
+			rowSample.Item("SampleBarCode") = dsDefault.Db.GetString(SampleGetByPrimaryKey, 3)
+			rowSample.Item("SampleDate") = dsDefault.Db.GetDateTime(SampleGetByPrimaryKey, 4)
+			rowSample.Item("SampleLocation") = dsDefault.Db.GetString(SampleGetByPrimaryKey, 5)
+			rowSample.Item("SampleNotes") = dsDefault.Db.GetString(SampleGetByPrimaryKey, 6)
+			rowSample.Item("SampleCustomField1") = dsDefault.Db.GetString(SampleGetByPrimaryKey, 7)
+			rowSample.Item("SampleCustomField2") = dsDefault.Db.GetString(SampleGetByPrimaryKey, 8)
+			rowSample.Item("SampleCustomField3") = dsDefault.Db.GetString(SampleGetByPrimaryKey, 9)
+			rowSample.Item("SampleCustomField4") = dsDefault.Db.GetString(SampleGetByPrimaryKey, 10)
+			rowSample.Item("SampleCustomField5") = dsDefault.Db.GetString(SampleGetByPrimaryKey, 11)
+			rowSample.Item("IsActive") = dsDefault.Db.GetBoolean(SampleGetByPrimaryKey, 12)
+			rowSample.Item("ProjectID") = dsDefault.Db.GetInt32(SampleGetByPrimaryKey, 13)
+			rowSample.Item("UserID") = dsDefault.Db.GetInt32(SampleGetByPrimaryKey, 14)
+			rowSample.Item("SampleParentID") = dsDefault.Db.GetInt64(SampleGetByPrimaryKey, 15)
 			sMode1 = Me.Gx_mode
 			Me.Gx_mode = StatementType.Select
 			Me.Gx_mode = sMode1
 		Else
 			RcdFound1 = 0
 		End If
-		LclSampleReader1.Close()
+		SampleGetByPrimaryKey.Close()
 	End Sub
 
 	'''
@@ -1009,33 +1009,33 @@ Public Class SampleDataAdapter
 				lockCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleID", DbType.Int64))
 			End If
 			lockCmdSample.SetParameter(0, rowSample.Item("SampleID"))
-			Dim LclSampleReader1 As IDataReader = lockCmdSample.FetchData()
+			Dim SampleLock As IDataReader = lockCmdSample.FetchData()
 			' Locked reports that the row could not be read because another transaction holds
 			' it. This is raised as SampleDataLockedException rather than as a data change.
 			If lockCmdSample.Locked Then
-				LclSampleReader1.Close()
+				SampleLock.Close()
 				Throw New SampleDataLockedException(String.Format(Globalization.CultureInfo.InvariantCulture, messageResourceManager.GetString("lock"), _
 				  resourceManagerTables.GetString("Sample")))
 			End If
-			' The comparison is split over three conditions, and _Condition carries a mismatch
+			' The comparison is split over three conditions, and rowChanged carries a mismatch
 			' from one to the next. A row deleted by someone else fails HasMoreRows and
 			' short-circuits to SampleDataChangedException without reading any column.
-			_Condition = False
-			If Not lockCmdSample.HasMoreRows OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleNoOriginal, dsDefault.Db.GetString(LclSampleReader1, 1))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleNameOriginal, dsDefault.Db.GetString(LclSampleReader1, 2))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleBarCodeOriginal, dsDefault.Db.GetString(LclSampleReader1, 3))) OrElse Not (DateTimeUtil.ObjectDateEquals(Me.m__SampleDateOriginal, dsDefault.Db.GetDateTime(LclSampleReader1, 4))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleLocationOriginal, dsDefault.Db.GetString(LclSampleReader1, 5))) Then
-				_Condition = True
+			rowChanged = False
+			If Not lockCmdSample.HasMoreRows OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleNoOriginal, dsDefault.Db.GetString(SampleLock, 1))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleNameOriginal, dsDefault.Db.GetString(SampleLock, 2))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleBarCodeOriginal, dsDefault.Db.GetString(SampleLock, 3))) OrElse Not (DateTimeUtil.ObjectDateEquals(Me.m__SampleDateOriginal, dsDefault.Db.GetDateTime(SampleLock, 4))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleLocationOriginal, dsDefault.Db.GetString(SampleLock, 5))) Then
+				rowChanged = True
 			End If
-			If _Condition OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleNotesOriginal, dsDefault.Db.GetString(LclSampleReader1, 6))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleCustomField1Original, dsDefault.Db.GetString(LclSampleReader1, 7))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleCustomField2Original, dsDefault.Db.GetString(LclSampleReader1, 8))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleCustomField3Original, dsDefault.Db.GetString(LclSampleReader1, 9))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleCustomField4Original, dsDefault.Db.GetString(LclSampleReader1, 10))) Then
-				_Condition = True
+			If rowChanged OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleNotesOriginal, dsDefault.Db.GetString(SampleLock, 6))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleCustomField1Original, dsDefault.Db.GetString(SampleLock, 7))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleCustomField2Original, dsDefault.Db.GetString(SampleLock, 8))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleCustomField3Original, dsDefault.Db.GetString(SampleLock, 9))) OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleCustomField4Original, dsDefault.Db.GetString(SampleLock, 10))) Then
+				rowChanged = True
 			End If
 			' Equals compares boxed values by type as well as value. The originals must be
 			' Boolean, Int32 and Int64 to match these reads, and a DBNull original never
 			' matches.
-			If _Condition OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleCustomField5Original, dsDefault.Db.GetString(LclSampleReader1, 11))) OrElse Not (Me.m__IsActiveOriginal.Equals(dsDefault.Db.GetBoolean(LclSampleReader1, 12))) OrElse Not (Me.m__ProjectIDOriginal.Equals(dsDefault.Db.GetInt32(LclSampleReader1, 13))) OrElse Not (Me.m__UserIDOriginal.Equals(dsDefault.Db.GetInt32(LclSampleReader1, 14))) OrElse Not (Me.m__SampleParentIDOriginal.Equals(dsDefault.Db.GetInt64(LclSampleReader1, 15))) Then
-				LclSampleReader1.Close()
+			If rowChanged OrElse Not (StringUtil.ObjectStringEquals(Me.m__SampleCustomField5Original, dsDefault.Db.GetString(SampleLock, 11))) OrElse Not (Me.m__IsActiveOriginal.Equals(dsDefault.Db.GetBoolean(SampleLock, 12))) OrElse Not (Me.m__ProjectIDOriginal.Equals(dsDefault.Db.GetInt32(SampleLock, 13))) OrElse Not (Me.m__UserIDOriginal.Equals(dsDefault.Db.GetInt32(SampleLock, 14))) OrElse Not (Me.m__SampleParentIDOriginal.Equals(dsDefault.Db.GetInt64(SampleLock, 15))) Then
+				SampleLock.Close()
 				Throw New SampleDataChangedException(String.Format(Globalization.CultureInfo.InvariantCulture, messageResourceManager.GetString("waschg"), _
 				  resourceManagerTables.GetString("Sample")))
 			End If
-			LclSampleReader1.Close()
+			SampleLock.Close()
 		End If
 	End Sub
 
@@ -1051,59 +1051,59 @@ Public Class SampleDataAdapter
 		AfterConfirmSample()
 		' SCOPE_IDENTITY returns the identity generated by this statement in the current
 		' scope. Identities generated by triggers on other tables are not returned.
-		Dim sblCmdSample As Deklarit.Data.ReadWriteCommand = connDefault.GetCommand("INSERT INTO [Sample] ([SampleNo], [SampleName], [SampleBarCode], [SampleDate], [SampleLocation], [SampleNotes], [SampleCustomField1], [SampleCustomField2], [SampleCustomField3], [SampleCustomField4], [SampleCustomField5], [IsActive], [ProjectID], [UserID], [SampleParentID]) VALUES (@SampleNo, @SampleName, @SampleBarCode, @SampleDate, @SampleLocation, @SampleNotes, @SampleCustomField1, @SampleCustomField2, @SampleCustomField3, @SampleCustomField4, @SampleCustomField5, @IsActive, @ProjectID, @UserID, @SampleParentID); SELECT SCOPE_IDENTITY()", False)
-		Dim LclSampleReader1 As IDataReader
-		If sblCmdSample.IDbCommand.Parameters.Count = 0 Then
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleNo", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleName", DbType.AnsiString, 256))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleBarCode", DbType.AnsiString, 256))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleDate", DbType.Date))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleLocation", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleNotes", DbType.AnsiString, 256))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField1", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField2", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField3", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField4", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField5", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@IsActive", DbType.Boolean))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@ProjectID", DbType.Int32))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserID", DbType.Int32))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleParentID", DbType.Int64))
+		Dim cmSampleInsert As Deklarit.Data.ReadWriteCommand = connDefault.GetCommand("INSERT INTO [Sample] ([SampleNo], [SampleName], [SampleBarCode], [SampleDate], [SampleLocation], [SampleNotes], [SampleCustomField1], [SampleCustomField2], [SampleCustomField3], [SampleCustomField4], [SampleCustomField5], [IsActive], [ProjectID], [UserID], [SampleParentID]) VALUES (@SampleNo, @SampleName, @SampleBarCode, @SampleDate, @SampleLocation, @SampleNotes, @SampleCustomField1, @SampleCustomField2, @SampleCustomField3, @SampleCustomField4, @SampleCustomField5, @IsActive, @ProjectID, @UserID, @SampleParentID); SELECT SCOPE_IDENTITY()", False)
+		Dim identity As IDataReader
+		If cmSampleInsert.IDbCommand.Parameters.Count = 0 Then
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleNo", DbType.AnsiString, 50))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleName", DbType.AnsiString, 256))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleBarCode", DbType.AnsiString, 256))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleDate", DbType.Date))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleLocation", DbType.AnsiString, 50))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleNotes", DbType.AnsiString, 256))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField1", DbType.AnsiString, 50))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField2", DbType.AnsiString, 50))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField3", DbType.AnsiString, 50))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField4", DbType.AnsiString, 50))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField5", DbType.AnsiString, 50))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@IsActive", DbType.Boolean))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@ProjectID", DbType.Int32))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserID", DbType.Int32))
+			cmSampleInsert.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleParentID", DbType.Int64))
 		End If
 		' With these mask bits set, foreign-key and duplicate-key failures are reported
 		' through ForeignKeyError and DupKey, which are checked below.
-		sblCmdSample.ErrorMask = sblCmdSample.ErrorMask Or DeklaritDB.ErrorMask.ForeignKey
-		sblCmdSample.ErrorMask = sblCmdSample.ErrorMask Or DeklaritDB.ErrorMask.DupKey
-		sblCmdSample.SetParameter(0, rowSample.Item("SampleNo"))
-		sblCmdSample.SetParameter(1, rowSample.Item("SampleName"))
-		sblCmdSample.SetParameter(2, rowSample.Item("SampleBarCode"))
-		sblCmdSample.SetParameterDateObject(3, rowSample.Item("SampleDate"))
-		sblCmdSample.SetParameter(4, rowSample.Item("SampleLocation"))
-		sblCmdSample.SetParameter(5, rowSample.Item("SampleNotes"))
-		sblCmdSample.SetParameter(6, rowSample.Item("SampleCustomField1"))
-		sblCmdSample.SetParameter(7, rowSample.Item("SampleCustomField2"))
-		sblCmdSample.SetParameter(8, rowSample.Item("SampleCustomField3"))
-		sblCmdSample.SetParameter(9, rowSample.Item("SampleCustomField4"))
-		sblCmdSample.SetParameter(10, rowSample.Item("SampleCustomField5"))
-		sblCmdSample.SetParameter(11, rowSample.Item("IsActive"))
-		sblCmdSample.SetParameter(12, rowSample.Item("ProjectID"))
-		sblCmdSample.SetParameter(13, rowSample.Item("UserID"))
-		sblCmdSample.SetParameter(14, rowSample.Item("SampleParentID"))
-		LclSampleReader1 = sblCmdSample.FetchData()
+		cmSampleInsert.ErrorMask = cmSampleInsert.ErrorMask Or DeklaritDB.ErrorMask.ForeignKey
+		cmSampleInsert.ErrorMask = cmSampleInsert.ErrorMask Or DeklaritDB.ErrorMask.DupKey
+		cmSampleInsert.SetParameter(0, rowSample.Item("SampleNo"))
+		cmSampleInsert.SetParameter(1, rowSample.Item("SampleName"))
+		cmSampleInsert.SetParameter(2, rowSample.Item("SampleBarCode"))
+		cmSampleInsert.SetParameterDateObject(3, rowSample.Item("SampleDate"))
+		cmSampleInsert.SetParameter(4, rowSample.Item("SampleLocation"))
+		cmSampleInsert.SetParameter(5, rowSample.Item("SampleNotes"))
+		cmSampleInsert.SetParameter(6, rowSample.Item("SampleCustomField1"))
+		cmSampleInsert.SetParameter(7, rowSample.Item("SampleCustomField2"))
+		cmSampleInsert.SetParameter(8, rowSample.Item("SampleCustomField3"))
+		cmSampleInsert.SetParameter(9, rowSample.Item("SampleCustomField4"))
+		cmSampleInsert.SetParameter(10, rowSample.Item("SampleCustomField5"))
+		cmSampleInsert.SetParameter(11, rowSample.Item("IsActive"))
+		cmSampleInsert.SetParameter(12, rowSample.Item("ProjectID"))
+		cmSampleInsert.SetParameter(13, rowSample.Item("UserID"))
+		cmSampleInsert.SetParameter(14, rowSample.Item("SampleParentID"))
+		identity = cmSampleInsert.FetchData()
 		'if no error
-		If Not sblCmdSample.ForeignKeyError AndAlso Not sblCmdSample.DupKey Then
+		If Not cmSampleInsert.ForeignKeyError AndAlso Not cmSampleInsert.DupKey Then
 			' SCOPE_IDENTITY comes back as a decimal, hence GetDecimal and the conversion to
 			' Int64. The new key is written back to the row so the caller sees the stored
 			' SampleID.
-			rowSample.SampleID = Convert.ToInt64(LclSampleReader1.GetDecimal(0))
+			rowSample.SampleID = Convert.ToInt64(identity.GetDecimal(0))
 		End If
-		LclSampleReader1.Close()
+		identity.Close()
 		' CheckIntegrityErrorsSample always throws. On a foreign-key or duplicate-key error the
 		' SampleUpdated event is not raised, and Update rolls the transaction back.
-		If sblCmdSample.ForeignKeyError Then
+		If cmSampleInsert.ForeignKeyError Then
 			CheckIntegrityErrorsSample()
 		End If
-		If sblCmdSample.DupKey Then
+		If cmSampleInsert.DupKey Then
 			Throw New ConstraintException()
 		End If
 		' SampleUpdated is raised inside the open transaction, before the commit.
@@ -1120,48 +1120,48 @@ Public Class SampleDataAdapter
 		' before SampleUpdating, so handlers only see rows that passed the check.
 		CheckOptimisticConcurrencySample()
 		AfterConfirmSample()
-		Dim sblCmdSample As Deklarit.Data.ReadWriteCommand = connDefault.GetCommand("UPDATE [Sample] SET [SampleNo]=@SampleNo, [SampleName]=@SampleName, [SampleBarCode]=@SampleBarCode, [SampleDate]=@SampleDate, [SampleLocation]=@SampleLocation, [SampleNotes]=@SampleNotes, [SampleCustomField1]=@SampleCustomField1, [SampleCustomField2]=@SampleCustomField2, [SampleCustomField3]=@SampleCustomField3, [SampleCustomField4]=@SampleCustomField4, [SampleCustomField5]=@SampleCustomField5, [IsActive]=@IsActive, [ProjectID]=@ProjectID, [UserID]=@UserID, [SampleParentID]=@SampleParentID  WHERE [SampleID] = @SampleID", False)
-		If sblCmdSample.IDbCommand.Parameters.Count = 0 Then
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleNo", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleName", DbType.AnsiString, 256))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleBarCode", DbType.AnsiString, 256))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleDate", DbType.Date))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleLocation", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleNotes", DbType.AnsiString, 256))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField1", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField2", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField3", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField4", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField5", DbType.AnsiString, 50))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@IsActive", DbType.Boolean))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@ProjectID", DbType.Int32))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserID", DbType.Int32))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleParentID", DbType.Int64))
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleID", DbType.Int64))
+		Dim cmSampleUpdate As Deklarit.Data.ReadWriteCommand = connDefault.GetCommand("UPDATE [Sample] SET [SampleNo]=@SampleNo, [SampleName]=@SampleName, [SampleBarCode]=@SampleBarCode, [SampleDate]=@SampleDate, [SampleLocation]=@SampleLocation, [SampleNotes]=@SampleNotes, [SampleCustomField1]=@SampleCustomField1, [SampleCustomField2]=@SampleCustomField2, [SampleCustomField3]=@SampleCustomField3, [SampleCustomField4]=@SampleCustomField4, [SampleCustomField5]=@SampleCustomField5, [IsActive]=@IsActive, [ProjectID]=@ProjectID, [UserID]=@UserID, [SampleParentID]=@SampleParentID  WHERE [SampleID] = @SampleID", False)
+		If cmSampleUpdate.IDbCommand.Parameters.Count = 0 Then
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleNo", DbType.AnsiString, 50))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleName", DbType.AnsiString, 256))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleBarCode", DbType.AnsiString, 256))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleDate", DbType.Date))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleLocation", DbType.AnsiString, 50))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleNotes", DbType.AnsiString, 256))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField1", DbType.AnsiString, 50))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField2", DbType.AnsiString, 50))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField3", DbType.AnsiString, 50))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField4", DbType.AnsiString, 50))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleCustomField5", DbType.AnsiString, 50))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@IsActive", DbType.Boolean))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@ProjectID", DbType.Int32))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@UserID", DbType.Int32))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleParentID", DbType.Int64))
+			cmSampleUpdate.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleID", DbType.Int64))
 		End If
 		' Only foreign-key errors are masked here. An update does not change SampleID, so no
 		' duplicate-key check applies.
-		sblCmdSample.ErrorMask = sblCmdSample.ErrorMask Or DeklaritDB.ErrorMask.ForeignKey
-		sblCmdSample.SetParameter(0, rowSample.Item("SampleNo"))
-		sblCmdSample.SetParameter(1, rowSample.Item("SampleName"))
-		sblCmdSample.SetParameter(2, rowSample.Item("SampleBarCode"))
-		sblCmdSample.SetParameterDateObject(3, rowSample.Item("SampleDate"))
-		sblCmdSample.SetParameter(4, rowSample.Item("SampleLocation"))
-		sblCmdSample.SetParameter(5, rowSample.Item("SampleNotes"))
-		sblCmdSample.SetParameter(6, rowSample.Item("SampleCustomField1"))
-		sblCmdSample.SetParameter(7, rowSample.Item("SampleCustomField2"))
-		sblCmdSample.SetParameter(8, rowSample.Item("SampleCustomField3"))
-		sblCmdSample.SetParameter(9, rowSample.Item("SampleCustomField4"))
-		sblCmdSample.SetParameter(10, rowSample.Item("SampleCustomField5"))
-		sblCmdSample.SetParameter(11, rowSample.Item("IsActive"))
-		sblCmdSample.SetParameter(12, rowSample.Item("ProjectID"))
-		sblCmdSample.SetParameter(13, rowSample.Item("UserID"))
-		sblCmdSample.SetParameter(14, rowSample.Item("SampleParentID"))
-		sblCmdSample.SetParameter(15, rowSample.Item("SampleID"))
+		cmSampleUpdate.ErrorMask = cmSampleUpdate.ErrorMask Or DeklaritDB.ErrorMask.ForeignKey
+		cmSampleUpdate.SetParameter(0, rowSample.Item("SampleNo"))
+		cmSampleUpdate.SetParameter(1, rowSample.Item("SampleName"))
+		cmSampleUpdate.SetParameter(2, rowSample.Item("SampleBarCode"))
+		cmSampleUpdate.SetParameterDateObject(3, rowSample.Item("SampleDate"))
+		cmSampleUpdate.SetParameter(4, rowSample.Item("SampleLocation"))
+		cmSampleUpdate.SetParameter(5, rowSample.Item("SampleNotes"))
+		cmSampleUpdate.SetParameter(6, rowSample.Item("SampleCustomField1"))
+		cmSampleUpdate.SetParameter(7, rowSample.Item("SampleCustomField2"))
+		cmSampleUpdate.SetParameter(8, rowSample.Item("SampleCustomField3"))
+		cmSampleUpdate.SetParameter(9, rowSample.Item("SampleCustomField4"))
+		cmSampleUpdate.SetParameter(10, rowSample.Item("SampleCustomField5"))
+		cmSampleUpdate.SetParameter(11, rowSample.Item("IsActive"))
+		cmSampleUpdate.SetParameter(12, rowSample.Item("ProjectID"))
+		cmSampleUpdate.SetParameter(13, rowSample.Item("UserID"))
+		cmSampleUpdate.SetParameter(14, rowSample.Item("SampleParentID"))
+		cmSampleUpdate.SetParameter(15, rowSample.Item("SampleID"))
 		' SampleID is the last parameter (index 15), matching the WHERE clause. The SET
 		' parameters follow the column order of the UPDATE text.
-		sblCmdSample.ExecuteStmt()
-		If sblCmdSample.ForeignKeyError Then
+		cmSampleUpdate.ExecuteStmt()
+		If cmSampleUpdate.ForeignKeyError Then
 			CheckIntegrityErrorsSample()
 		End If
 		OnSampleUpdated(New SampleEventArgs(rowSample, StatementType.Update))
@@ -1178,19 +1178,19 @@ Public Class SampleDataAdapter
 		Gx_mode = StatementType.Delete
 		CheckOptimisticConcurrencySample()
 		AfterConfirmSample()
-		Dim sblCmdSample As DeklaritDB.ReadWriteCommand = connDefault.GetCommand("DELETE FROM [Sample]  WHERE [SampleID] = @SampleID", False)
-		If sblCmdSample.IDbCommand.Parameters.Count = 0 Then
-			sblCmdSample.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleID", DbType.Int64))
+		Dim cmSampleDelete As DeklaritDB.ReadWriteCommand = connDefault.GetCommand("DELETE FROM [Sample]  WHERE [SampleID] = @SampleID", False)
+		If cmSampleDelete.IDbCommand.Parameters.Count = 0 Then
+			cmSampleDelete.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@SampleID", DbType.Int64))
 		End If
 		' A foreign-key error from the DELETE is reported through ForeignKeyError instead of
 		' failing immediately.
-		sblCmdSample.ErrorMask = sblCmdSample.ErrorMask Or DeklaritDB.ErrorMask.ForeignKey
+		cmSampleDelete.ErrorMask = cmSampleDelete.ErrorMask Or DeklaritDB.ErrorMask.ForeignKey
 
-		sblCmdSample.SetParameter(0, rowSample.Item("SampleID"))
-		sblCmdSample.ExecuteStmt()
+		cmSampleDelete.SetParameter(0, rowSample.Item("SampleID"))
+		cmSampleDelete.ExecuteStmt()
 		' A child sample that still references this row is reported as
 		' SampleInvalidDeleteException.
-		If (sblCmdSample.ForeignKeyError) Then
+		If (cmSampleDelete.ForeignKeyError) Then
 			CheckDeleteErrorsSample()
 		End If
 		' The event row is the copy of the original values made in ReadRowSample.
@@ -1666,7 +1666,7 @@ Public Class SampleDataAdapter
 		Me.m__ProjectIDOriginal = New Object
 		Me.m__UserIDOriginal = New Object
 		Me.m__SampleParentIDOriginal = New Object
-		_Condition = False
+		rowChanged = False
 		IsModified = 0
 		m_WhereString = ""
 

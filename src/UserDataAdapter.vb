@@ -65,9 +65,9 @@ Public Class UserDataAdapter
 
     Public Overridable Function [FillSchema](ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
 
-        Dim dtNew As Data.DataTable() = New Data.DataTable(dataSet.Tables.Count - 1) {}
-        dataSet.Tables.CopyTo(dtNew, 0)
-        Return dtNew
+        Dim dataTables As Data.DataTable() = New Data.DataTable(dataSet.Tables.Count - 1) {}
+        dataSet.Tables.CopyTo(dataTables, 0)
+        Return dataTables
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As UserDataSet, ByVal dataRecord As System.Data.IDataRecord) As Integer
@@ -179,11 +179,11 @@ Public Class UserDataAdapter
 
     Public Overridable Function GetFillParameters() As System.Data.IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters
         If Me.fillDataParameters Is Nothing Then
-            Dim lFactory As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
-            Dim ltempPrimaryKeyParameter As DbParameter = lFactory.CreateParameter
-            ltempPrimaryKeyParameter.ParameterName = "UserID"
-            ltempPrimaryKeyParameter.DbType = System.Data.DbType.Int32
-            Me.fillDataParameters = New DbParameter() {ltempPrimaryKeyParameter}
+            Dim factory As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
+            Dim parameter As DbParameter = factory.CreateParameter
+            parameter.ParameterName = "UserID"
+            parameter.DbType = System.Data.DbType.Int32
+            Me.fillDataParameters = New DbParameter() {parameter}
         End If
         Return Me.fillDataParameters
     End Function
@@ -489,11 +489,11 @@ Public Class UserDataAdapter
 
     Private Sub LoadChildUser(ByVal startRow As Int32, ByVal maxRows As Int32)
         CreateNewRowUser()
-        Dim cTempEnforceConstraints As Boolean = UserSet.EnforceConstraints
+        Dim enforceConstraints As Boolean = UserSet.EnforceConstraints
         UserSet.User.BeginLoadData()
         ScanStartUser(startRow, maxRows)
         UserSet.User.EndLoadData()
-        UserSet.EnforceConstraints = cTempEnforceConstraints
+        UserSet.EnforceConstraints = enforceConstraints
     End Sub
 
     Private Sub LoadDataUser(ByVal maxRows As Int32)
@@ -519,11 +519,11 @@ Public Class UserDataAdapter
     End Sub
 
     Private Sub LoadByUserID(ByVal startRow As Int32, ByVal maxRows As Int32)
-        Dim cTempEnforceConstraints As Boolean = UserSet.EnforceConstraints
+        Dim enforceConstraints As Boolean = UserSet.EnforceConstraints
         UserSet.User.BeginLoadData()
         ScanByUserID(startRow, maxRows)
         UserSet.User.EndLoadData()
-        UserSet.EnforceConstraints = cTempEnforceConstraints
+        UserSet.EnforceConstraints = enforceConstraints
         If UserSet.User.Count > 0 Then
             rowUser = UserSet.User.Item(UserSet.User.Count - 1)
         End If

@@ -137,10 +137,10 @@ Public Class vwProjectByNameDataAdapter
             Dim factory As DbProviderFactory = DbProviderFactories.GetFactory( _
             "System.Data.SqlClient")
 
-            Dim Param0 As DbParameter = factory.CreateParameter()
-            Param0.ParameterName = "strProjectName"
-            Param0.DbType = DbType.AnsiString
-            fillDataParameters = New DbParameter() {Param0}
+            Dim pstrProjectName As DbParameter = factory.CreateParameter()
+            pstrProjectName.ParameterName = "strProjectName"
+            pstrProjectName.DbType = DbType.AnsiString
+            fillDataParameters = New DbParameter() {pstrProjectName}
           
         End If
 
@@ -355,7 +355,7 @@ Public Class vwProjectByNameDataAdapter
                        orderString & "" _
                        & ""
             Else
-                Dim N1 As Integer
+                Dim recordCount As Integer
 
 
                 ' m_WhereString always starts with " WHERE " at this point, so this picks " AND ".
@@ -366,10 +366,10 @@ Public Class vwProjectByNameDataAdapter
                 End If
 
                 ' calculate row number in current page
-                N1 = GetInternalRecordCount(AV8strProj)
+                recordCount = GetInternalRecordCount(AV8strProj)
                 ' Clamps the page to the rows that exist after startRow. Examples with startRow 20
                 ' and maxRows 10: a count of 40 gives 10, 25 gives 5, and 15 gives 0.
-                m_TopRowCount = IIf(N1 >= startRow + maxRows, maxRows, IIf(N1 >= startRow, N1 - startRow, 0))
+                m_TopRowCount = IIf(recordCount >= startRow + maxRows, maxRows, IIf(recordCount >= startRow, recordCount - startRow, 0))
                 If m_TopRowCount = 0 Then
                     ' Nothing lies past startRow, so no page query is run. The caller's Finally
                     ' still disposes the store.

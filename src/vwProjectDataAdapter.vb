@@ -159,14 +159,14 @@ End Function
 
     Public Overridable Function GetFillParameters() As IDataParameter() Implements IDataAdapter.GetFillParameters
         If fillDataParameters Is Nothing Then
-            Dim dbf As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
-            Dim pstrProjectNo As DbParameter = dbf.CreateParameter
+            Dim factory As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
+            Dim pstrProjectNo As DbParameter = factory.CreateParameter
       pstrProjectNo.ParameterName = "strProjectNo"
       pstrProjectNo.DbType = DbType.AnsiString
-            Dim pstrProjectName As DbParameter = dbf.CreateParameter
+            Dim pstrProjectName As DbParameter = factory.CreateParameter
       pstrProjectName.ParameterName = "strProjectName"
       pstrProjectName.DbType = DbType.AnsiString
-            Dim pblnIsActive As DbParameter = dbf.CreateParameter
+            Dim pblnIsActive As DbParameter = factory.CreateParameter
       pblnIsActive.ParameterName = "blnIsActive"
       pblnIsActive.DbType = DbType.Boolean
             fillDataParameters = New DbParameter() {pstrProjectNo, pstrProjectName, pblnIsActive}
@@ -241,10 +241,10 @@ End Function
     Private Function GetInternalRecordCount(ByVal strProjectNo As String, ByVal strProjectName As String, ByVal blnIsActive As Boolean) As Integer
         
   Me.connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
-  Dim m_WhereString As String
-  m_WhereString = " WHERE ([ProjectNo] like '%' + @strProjectNo + '%' and [ProjectName] like '%' + @strProjectName + '%') AND ([ProjectIsActive] = @blnIsActive)"
+  Dim whereString As String
+  whereString = " WHERE ([ProjectNo] like '%' + @strProjectNo + '%' and [ProjectName] like '%' + @strProjectName + '%') AND ([ProjectIsActive] = @blnIsActive)"
   
-  scmdbuf = "SELECT COUNT(*) FROM [Project]" & m_WhereString & "  "
+  scmdbuf = "SELECT COUNT(*) FROM [Project]" & whereString & "  "
 
   cmProjectSelect1 = Me.connDefault.GetCommand(scmdbuf, false)
 

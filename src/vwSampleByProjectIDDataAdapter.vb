@@ -194,10 +194,10 @@ Public Class vwSampleByProjectIDDataAdapter
     ''' <param name="dataSet">Specifies the DataSet to be filled.</param>
     ''' <param name="schemaType">Specifies the schema to be used.</param>
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim dtTemp As DataTable() = New DataTable(dataSet.Tables.Count - 1) {}
+        Dim tables As DataTable() = New DataTable(dataSet.Tables.Count - 1) {}
 
-        dataSet.Tables.CopyTo(dtTemp, 0)
-        Return dtTemp
+        dataSet.Tables.CopyTo(tables, 0)
+        Return tables
 
     End Function
 
@@ -217,10 +217,10 @@ Public Class vwSampleByProjectIDDataAdapter
         ' Int32 and has no value when created.
         If fillDataParameters Is Nothing Then
             Dim factory As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
-            Dim param1 As DbParameter = factory.CreateParameter()
-            param1.ParameterName = "intProjectID"
-            param1.DbType = DbType.Int32
-            fillDataParameters = New DbParameter() {param1}
+            Dim pintProjectID As DbParameter = factory.CreateParameter()
+            pintProjectID.ParameterName = "intProjectID"
+            pintProjectID.DbType = DbType.Int32
+            fillDataParameters = New DbParameter() {pintProjectID}
         End If
         Return fillDataParameters
     End Function

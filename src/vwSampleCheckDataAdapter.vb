@@ -205,10 +205,10 @@ Public Class vwSampleCheckDataAdapter
 
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 
-        Dim m_WhereString As String
-        m_WhereString = " WHERE T1.[SampleNo] = @strSampleNo"
+        Dim whereString As String
+        whereString = " WHERE T1.[SampleNo] = @strSampleNo"
 
-        scmdbuf = "SELECT " & "COUNT(*)" & " FROM " & "([Sample] T1 INNER JOIN [Project] T2 ON T2.[ProjectID] = T1.[ProjectID])" & m_WhereString & "  "
+        scmdbuf = "SELECT " & "COUNT(*)" & " FROM " & "([Sample] T1 INNER JOIN [Project] T2 ON T2.[ProjectID] = T1.[ProjectID])" & whereString & "  "
 
         cmSampleSelect1 = connDefault.GetCommand(scmdbuf, False)
         If cmSampleSelect1.IDbCommand.Parameters.Count = 0 Then

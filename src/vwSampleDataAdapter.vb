@@ -210,10 +210,10 @@ Public Class vwSampleDataAdapter
 	System.Data.IDataAdapter.FillSchema
 
 		' Returns the DataSet's existing tables unchanged. With no tables the array is empty.
-		Dim adtbl(dataSet.Tables.Count - 1) As DataTable
-		dataSet.Tables.CopyTo(adtbl, 0)
+		Dim tables(dataSet.Tables.Count - 1) As DataTable
+		dataSet.Tables.CopyTo(tables, 0)
 
-		FillSchema = adtbl
+		FillSchema = tables
 	End Function
 
 	Public Overridable Function Update(ByVal dataSet As System.Data.DataSet) As Integer Implements _
@@ -232,42 +232,42 @@ Public Class vwSampleDataAdapter
 		' The array is built once and cached, and later calls return the same array. Its order is
 		' SampleNo, SampleName, ProjectName, SampleLocation, StartDate, EndDate, which the Fill
 		' and FillPage overloads read by index.
-		If FillDataParameters Is Nothing Then
-			Dim cmCurrentProvider As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")			
+		If fillDataParameters Is Nothing Then
+			Dim factory As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")			
 
 			Dim dbpstrSampleNo As Data.Common.DbParameter
-			dbpstrSampleNo = cmCurrentProvider.CreateParameter
+			dbpstrSampleNo = factory.CreateParameter
 			dbpstrSampleNo.ParameterName = "strSampleNo"
 			dbpstrSampleNo.DbType = DbType.AnsiString
 
 			Dim dbpstrSampleName As Data.Common.DbParameter
-			dbpstrSampleName = cmCurrentProvider.CreateParameter
+			dbpstrSampleName = factory.CreateParameter
 			dbpstrSampleName.ParameterName = "strSampleName"
 			dbpstrSampleName.DbType = DbType.AnsiString
 			
 			Dim dbpstrProjectName As Data.Common.DbParameter
-			dbpstrProjectName = cmCurrentProvider.CreateParameter
+			dbpstrProjectName = factory.CreateParameter
 			dbpstrProjectName.ParameterName = "strProjectName"
 			dbpstrProjectName.DbType = DbType.AnsiString
 			
 			Dim dbpstrSampleLocation As Data.Common.DbParameter
-			dbpstrSampleLocation = cmCurrentProvider.CreateParameter
+			dbpstrSampleLocation = factory.CreateParameter
 			dbpstrSampleLocation.ParameterName = "strSampleLocation"
 			dbpstrSampleLocation.DbType = DbType.AnsiString
 			
 			Dim dbpdtStartDate As Data.Common.DbParameter
-			dbpdtStartDate = cmCurrentProvider.CreateParameter
+			dbpdtStartDate = factory.CreateParameter
 			dbpdtStartDate.ParameterName = "dtStartDate"
 			dbpdtStartDate.DbType = DbType.Date
 			
 			Dim dbpdtEndDate As Data.Common.DbParameter
-			dbpdtEndDate = cmCurrentProvider.CreateParameter
+			dbpdtEndDate = factory.CreateParameter
 			dbpdtEndDate.ParameterName = "dtEndDate"
 			dbpdtEndDate.DbType = DbType.Date
  			 			 			
-			FillDataParameters = New DbParameter() {dbpstrSampleNo, dbpstrSampleName, dbpstrProjectName, dbpstrSampleLocation, dbpdtStartDate, dbpdtEndDate}
+			fillDataParameters = New DbParameter() {dbpstrSampleNo, dbpstrSampleName, dbpstrProjectName, dbpstrSampleLocation, dbpdtStartDate, dbpdtEndDate}
 		End If
-		Return FillDataParameters
+		Return fillDataParameters
 	End Function
 
 	Private Sub SetFillParameters(ByVal strSampleNo As String, _
@@ -301,7 +301,7 @@ Public Class vwSampleDataAdapter
 
 		Initialize
 
-		connDefault = dsDefault.GetReadWriteConnection (DaCurrentTransaction)
+		connDefault = dsDefault.GetReadWriteConnection (daCurrentTransaction)
 		vwSampleSet = dataSet
   		
 		SetFillParameters(strSampleNo, strSampleName, strProjectName, strSampleLocation, dtStartDate, dtEndDate)
@@ -342,7 +342,7 @@ Public Class vwSampleDataAdapter
 
 		Initialize
 
-		connDefault = dsDefault.GetReadWriteConnection (DaCurrentTransaction)
+		connDefault = dsDefault.GetReadWriteConnection (daCurrentTransaction)
 		vwSampleSet = dataSet
   		
 		SetFillParameters(strSampleNo, strSampleName, strProjectName, strSampleLocation, dtStartDate, dtEndDate)
@@ -395,14 +395,14 @@ End Function
 
 		Dim whereString as String
 
-		connDefault = dsDefault.GetReadWriteConnection (DaCurrentTransaction)
+		connDefault = dsDefault.GetReadWriteConnection (daCurrentTransaction)
 
 		
 		whereString = " WHERE (T1.[SampleNo] like '%' + @strSampleNo + '%') AND (T1.[SampleName] like '%' + @strSampleName + '%') AND (T2.[ProjectName] like '%' + @strProjectName + '%') AND (T1.[SampleDate] >= @dtStartDate and T1.[SampleDate] <= @dtEndDate) AND (T1.[SampleLocation] like '%' + @strSampleLocation + '%')"
-		SCmdBuf = "SELECT COUNT(*) FROM ([Sample] T1 INNER JOIN [Project] T2 ON T2.[ProjectID] = T1.[ProjectID])" + whereString + "  "
+		scmdbuf = "SELECT COUNT(*) FROM ([Sample] T1 INNER JOIN [Project] T2 ON T2.[ProjectID] = T1.[ProjectID])" + whereString + "  "
 
 
-		cmSampleSelect1 = connDefault.GetCommand (SCmdBuf, False)
+		cmSampleSelect1 = connDefault.GetCommand (scmdbuf, False)
 		
 		' Parameters are added only when the command has none, so a command that already carries
 		' them just gets new values. The Add order and the SetParameter indexes must change
@@ -425,7 +425,7 @@ End Function
 		lV10strPro = StringUtil.PadRight (StringUtil.RTrim (strProjectName), 50, "%")
 		lV11strSam = StringUtil.PadRight (StringUtil.RTrim (strSampleLocation), 50, "%")
 		' These positions follow the Add order above, where location is last, while
-		' FillDataParameters holds it fourth.
+		' fillDataParameters holds it fourth.
 		cmSampleSelect1.SetParameter(0, lV8strSamp)
 		cmSampleSelect1.SetParameter(1, lV9strSamp)
 		cmSampleSelect1.SetParameter(2, lV10strPro)
@@ -480,11 +480,11 @@ End Function
 	End Function
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwSampleDataSet) As Integer Implements IvwSampleDataAdapter.Fill
-		If Not FillDataParameters Is Nothing Then
+		If Not fillDataParameters Is Nothing Then
 		' The filter is rebuilt from the stored parameter values. Both dates go through ToString
 		' and DateTime.Parse, so they depend on the current culture. Throws ArgumentException when
 		' no earlier call has built the parameters.
-		Call Fill(dataSet, FillDataParameters(0).Value.ToString , FillDataParameters(1).Value.ToString , FillDataParameters(2).Value.ToString , FillDataParameters(3).Value.ToString , DateTime.Parse( FillDataParameters(4).Value.ToString ), DateTime.Parse( FillDataParameters(5).Value.ToString ))
+		Call Fill(dataSet, fillDataParameters(0).Value.ToString , fillDataParameters(1).Value.ToString , fillDataParameters(2).Value.ToString , fillDataParameters(3).Value.ToString , DateTime.Parse( fillDataParameters(4).Value.ToString ), DateTime.Parse( fillDataParameters(5).Value.ToString ))
 		
 		Else
 			Throw New ArgumentException
@@ -493,8 +493,8 @@ End Function
 	End Function
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwSampleDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSampleDataAdapter.FillPage
-		If Not FillDataParameters Is Nothing Then
-		Call FillPage(dataSet, FillDataParameters(0).Value.ToString , FillDataParameters(1).Value.ToString , FillDataParameters(2).Value.ToString , FillDataParameters(3).Value.ToString , DateTime.Parse( FillDataParameters(4).Value.ToString ), DateTime.Parse( FillDataParameters(5).Value.ToString ), startRow, maxRows)
+		If Not fillDataParameters Is Nothing Then
+		Call FillPage(dataSet, fillDataParameters(0).Value.ToString , fillDataParameters(1).Value.ToString , fillDataParameters(2).Value.ToString , fillDataParameters(3).Value.ToString , DateTime.Parse( fillDataParameters(4).Value.ToString ), DateTime.Parse( fillDataParameters(5).Value.ToString ), startRow, maxRows)
 		
 		Else
 			Throw New ArgumentException

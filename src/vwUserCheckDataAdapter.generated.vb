@@ -463,11 +463,11 @@ Public Class vwUserCheckDataAdapter
 			UserSelect2 = .FetchData()
 		End With
 
-		Dim scrap As Integer = 0
+		Dim rowNumber As Integer = 0
 		' Columns are read before Read is called, so FetchData must leave the reader on the first
-		' row with HasMoreRows set. With maxRows -1, scrap never equals it and the loop runs to
+		' row with HasMoreRows set. With maxRows -1, rowNumber never equals it and the loop runs to
 		' the end.
-		While ((cmUserSelect2.HasMoreRows) And (scrap <> maxRows))
+		While ((cmUserSelect2.HasMoreRows) And (rowNumber <> maxRows))
 			m_UserID = dsDefault.Db.GetInt32(UserSelect2, 0, m__UserIDIsNull)
 			m_UserNo = dsDefault.Db.GetString(UserSelect2, 1, m__UserNoIsNull)
 			m_UserName = dsDefault.Db.GetString(UserSelect2, 2, m__UserNameIsNull)
@@ -482,7 +482,7 @@ Public Class vwUserCheckDataAdapter
 			rowUser("UserIsActive") = IIf(m__UserIsActiveIsNull, System.Convert.DBNull, m_UserIsActive)
 			AddRowUser()
 
-			scrap = scrap + 1
+			rowNumber = rowNumber + 1
 			cmUserSelect2.HasMoreRows = UserSelect2.Read()
 		End While
 

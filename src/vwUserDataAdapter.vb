@@ -140,7 +140,6 @@ Public Class vwUserDataAdapter
 	Private m_WhereString As String
 	Private sWhereSep As String
 
-	Private dktmp_char1 As String
 	' ### Where variables ###
 	Dim AV10blnUse As Boolean
 	' ### Nullability booleans, which are buffers for null values read from the database ###
@@ -563,11 +562,10 @@ Public Class vwUserDataAdapter
                 Else
                     sWhereSep = " AND "
                 End If
-                ' This local hides the field of the same name. Example: with 25 matches, startRow
-                ' 20 and maxRows 10 give 5 rows; startRow 30 gives 0, and the method returns
-                ' without running the page query.
-                Dim m_RecordCount As Integer = GetInternalRecordCount(AV8strUser, AV9strUser, AV10blnUse)
-                m_TopRowCount = CType(IIf((m_RecordCount >= (startRow + maxRows)), maxRows, IIf((m_RecordCount >= startRow), m_RecordCount - startRow, 0)), Integer)
+                ' Example: with 25 matches, startRow 20 and maxRows 10 give 5 rows; startRow 30
+                ' gives 0, and the method returns without running the page query.
+                Dim recordCount As Integer = GetInternalRecordCount(AV8strUser, AV9strUser, AV10blnUse)
+                m_TopRowCount = CType(IIf((recordCount >= (startRow + maxRows)), maxRows, IIf((recordCount >= startRow), recordCount - startRow, 0)), Integer)
                 If m_TopRowCount = 0 Then
                     Return
                 End If
@@ -730,8 +728,6 @@ Public Class vwUserDataAdapter
 
         m__UserIsActiveIsNull = False
         m_UserIsActive = False
-
-        dktmp_char1 = ""
 
         ' ### Special initializer for transaction support. You can change its behavior if you have again ###
         ' ### the problem you had before adding automated transaction support ###

@@ -213,9 +213,9 @@ Public Class vwUserGetByNameExactDataAdapter
 				Implements IDataAdapter.FillSchema
 		' Returns the tables already in the dataset and never reads the database; schemaType
 		' is not used.
-		Dim tblret(targetDataSet.Tables.Count - 1) As DataTable
-		targetDataSet.Tables.CopyTo(tblret, 0)
-		Return tblret
+		Dim tables(targetDataSet.Tables.Count - 1) As DataTable
+		targetDataSet.Tables.CopyTo(tables, 0)
+		Return tables
 	End Function
 
 	''' <summary>
@@ -236,11 +236,11 @@ Public Class vwUserGetByNameExactDataAdapter
 			Implements IDataAdapter.GetFillParameters
 		' The parameter array is built once and cached, and later calls return the same array.
 		If fillDataParameters Is Nothing Then
-			Dim dbProvider As DbProviderFactory
-			dbProvider = DbProviderFactories.GetFactory("System.Data.SqlClient")
+			Dim factory As DbProviderFactory
+			factory = DbProviderFactories.GetFactory("System.Data.SqlClient")
 
 			Dim pstrUserName As DbParameter
-			pstrUserName = dbProvider.CreateParameter()
+			pstrUserName = factory.CreateParameter()
 			pstrUserName.ParameterName = "strUserName"
 			pstrUserName.DbType = DbType.AnsiString
 			' Size was not specified explicitly in the stored procedure.
@@ -604,10 +604,10 @@ Public Class vwUserGetByNameExactDataAdapter
 		cmUserSelect2.ErrorMask = cmUserSelect2.ErrorMask Or ErrorMask.NoRows
 		UserSelect2 = cmUserSelect2.FetchData()
 
-		Dim iCpt As Integer = 0
-		' iCpt starts at 0 and only grows, so a maxRows of -1 never stops the loop early and
+		Dim rowNumber As Integer = 0
+		' rowNumber starts at 0 and only grows, so a maxRows of -1 never stops the loop early and
 		' TOP maxRows still caps it.
-		Do While cmUserSelect2.HasMoreRows AndAlso iCpt <> maxRows
+		Do While cmUserSelect2.HasMoreRows AndAlso rowNumber <> maxRows
 			m_UserID = dsDefault.Db.GetInt32(UserSelect2, 0, m__UserIDIsNull)
 			m_UserName = dsDefault.Db.GetString(UserSelect2, 1, m__UserNameIsNull)
 
@@ -624,7 +624,7 @@ Public Class vwUserGetByNameExactDataAdapter
 			' pending inserts.
 			AddRowUser()
 
-			iCpt += 1
+			rowNumber += 1
 			cmUserSelect2.HasMoreRows = UserSelect2.Read()
 		Loop
 
