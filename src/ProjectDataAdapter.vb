@@ -13,7 +13,6 @@ Imports Deklarit.Utils.Mode
 Imports Deklarit.Utils.StringUtil
 Imports Deklarit.Utils.DateTimeUtil
 Imports System.Data.Common
-Imports Deklarit.Properties
 Imports System.Runtime.InteropServices
 
 ''' <summary>

@@ -1,6 +1,5 @@
 Imports System.Threading
 Imports Deklarit.Data
-Imports Deklarit.Validation
 Imports Microsoft.Practices.EnterpriseLibrary.Common
 
 

@@ -2,12 +2,8 @@ Imports System.Configuration
 Imports System.Data.Common
 Imports System.Resources
 Imports System.Threading
-Imports Deklarit.Checking
 Imports Deklarit.Data
 Imports Deklarit.Utils
-Imports Deklarit.EasyProgramming
-Imports Deklarit.EasyProgramming.Security
-Imports Deklarit.Internationalization
 
 ''' <summary>
 ''' Opens a forward-only reader for the exact user name match. The caller must call Dispose or
